@@ -1,0 +1,5 @@
+Imports System.Reflection
+
+<Assembly: AssemblyTitle("DRADEVIO.bt.psda.Core.PluginAppInterface")>
+<Assembly: AssemblyProduct("DRADEVIO Plugin Application Interface")>
+<Assembly: AssemblyVersion("1.0.0.0")>
