@@ -6,7 +6,15 @@ Imports DRADEVIO.bt.psda.Core.DeviceManager.AppUtility
 ''' </summary>
 Public Module TestApp
 
-    Private ReadOnly m_Root As String = Path.Combine(Path.GetTempPath(), "dm001tests-" & Guid.NewGuid().ToString("N"))
+    Private ReadOnly m_Root As String = makeRoot()
+
+    Private Function makeRoot() As String
+        Dim root = Path.Combine(Path.GetTempPath(), "dm001tests-" & Guid.NewGuid().ToString("N"))
+        Dim cleanUp As EventHandler = Sub() If Directory.Exists(root) Then Directory.Delete(root, True)
+        AddHandler AppDomain.CurrentDomain.DomainUnload, cleanUp
+        AddHandler AppDomain.CurrentDomain.ProcessExit, cleanUp
+        Return root
+    End Function
 
     ''' <summary>新しい MyApp を InitMyApplication して返す (前のテストの保存内容は残る)</summary>
     Public Function Restart() As CMyApp
@@ -42,7 +50,18 @@ Public Module TestApp
 
     ''' <summary>次に出るメッセージボックスに result で答える</summary>
     Public Sub AnswerMessageBox(ByVal result As DialogResult)
-        OnDialog(Of Form)(Sub(f) f.DialogResult = result)
+        Dim timer As New Timer With {.Interval = 50}
+        AddHandler timer.Tick, Sub()
+                                   For Each f As Form In Application.OpenForms
+                                       If f.GetType().Name = "MessageBoxForm" AndAlso f.Visible Then
+                                           timer.Stop()
+                                           timer.Dispose()
+                                           f.DialogResult = result
+                                           Return
+                                       End If
+                                   Next
+                               End Sub
+        timer.Start()
     End Sub
 
     ''' <summary>コントロールを載せたフォームを表示する (Load を走らせる)</summary>
