@@ -1,0 +1,43 @@
+// The stand-in printer: a console program that plays the network printer the programs manage, for runs and tests
+// on this machine. Its SNMP agent (SnmpAgent.cs) answers v1/v2c GET, GETNEXT and SET on UDP from the MIB in
+// DeviceStandIn.mib.txt. Every option is "--name value":
+//   --snmp-port N             UDP port of the SNMP agent (161)
+//   --read-community NAME     community for reading (public)
+//   --write-community NAME    community for writing (private)
+//   --sys-object-id OID       sysObjectID.0 (one of the Tougou family)
+using System;
+using System.Collections.Generic;
+using System.Net;
+using System.Threading;
+
+namespace DeviceStandIn
+{
+    public static class Program
+    {
+        public static int Main(string[] args)
+        {
+            int snmpPort = 161;
+            var agent = new SnmpAgent();
+            var options = new Dictionary<string, Action<string>>
+            {
+                { "--snmp-port", v => snmpPort = int.Parse(v) },
+                { "--read-community", v => agent.ReadCommunity = v },
+                { "--write-community", v => agent.WriteCommunity = v },
+                { "--sys-object-id", v => agent.SysObjectId = v },
+            };
+            for (int i = 0; i < args.Length; i += 2)
+            {
+                if (!options.ContainsKey(args[i]) || i + 1 >= args.Length)
+                {
+                    Console.Error.WriteLine("usage: DeviceStandIn.exe [" + string.Join(" N] [", options.Keys) + " N]");
+                    return 2;
+                }
+                options[args[i]](args[i + 1]);
+            }
+            agent.Start(IPAddress.Any, snmpPort);
+            Console.WriteLine("DeviceStandIn: SNMP agent on UDP port " + agent.Port + " (read '" + agent.ReadCommunity + "', write '" + agent.WriteCommunity + "', sysObjectID " + agent.SysObjectId + ")");
+            Thread.Sleep(Timeout.Infinite);
+            return 0;
+        }
+    }
+}
