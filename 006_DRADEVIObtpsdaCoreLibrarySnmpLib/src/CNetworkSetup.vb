@@ -75,6 +75,7 @@ Public Class CNetworkSetup
 
         ' A nonzero error status means the agent rejected the set; Interrupt stops the pending
         ' request.
+        m_Result = (e.ErrorStatus = 0)
         If e.ErrorStatus <> 0 Then
             snmpMgr.Interrupt()
         End If
