@@ -25,12 +25,13 @@ namespace nsoftware.IPWorks
         /// <summary>Seconds to wait for the echo reply.</summary>
         public int Timeout { get; set; } = 60;
 
-        /// <summary>Sends one echo request and raises OnResponse with its answer, or OnError when none comes within Timeout.</summary>
+        /// <summary>Sends one echo request and raises OnResponse with its answer, or OnError when none comes within Timeout.
+        /// The host is an IP address in text (its caller checks addresses); other text throws, and no name is looked up.</summary>
         public void PingHost(string host)
         {
             using (var ping = new System.Net.NetworkInformation.Ping())
             {
-                var reply = ping.Send(Snmpmgr.ResolveHost(host), Math.Max(1, Timeout) * 1000);
+                var reply = ping.Send(System.Net.IPAddress.Parse(host), Math.Max(1, Timeout) * 1000);
                 if (reply.Status == IPStatus.TimedOut) OnError?.Invoke(this, new PingErrorEventArgs());
                 else OnResponse?.Invoke(this, new PingResponseEventArgs { ResponseStatus = reply.Status == IPStatus.Success ? "OK" : reply.Status.ToString() });
             }
