@@ -1,6 +1,7 @@
 // The stand-in printer's SNMP agent (see Program.cs): v1/v2c GET, GETNEXT and SET on UDP over an in-memory MIB
-// loaded from DeviceStandIn.mib.txt. Start it in a program or in a test: new SnmpAgent().Start(IPAddress.Loopback, 0),
-// then Port is the UDP port it listens on.
+// loaded from DeviceStandIn.mib.txt, answering senders on 127.0.0.0/8 only. Start it in a program or in a test:
+// new SnmpAgent().Start(IPAddress.Loopback, 0), then Port is the UDP port it listens on (IPAddress.Any also hears
+// broadcasts to 127.255.255.255).
 using System;
 using System.Collections.Generic;
 using System.IO;
@@ -110,6 +111,7 @@ namespace DeviceStandIn
                 try { data = udp.Receive(ref from); }
                 catch (ObjectDisposedException) { return; }
                 catch (SocketException) { if (udp.Client == null) return; continue; }
+                if (from.Address.GetAddressBytes()[0] != 127) continue;   // answers this machine only (127.0.0.0/8)
                 try
                 {
                     var reply = Answer(SnmpMessage.Decode(data, data.Length));
