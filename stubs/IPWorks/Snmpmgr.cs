@@ -175,7 +175,10 @@ namespace nsoftware.IPWorks
             try { data = udp.EndReceive(ar, ref from); }
             catch (ObjectDisposedException) { return; }
             catch (SocketException) { OnError?.Invoke(this, new SnmpmgrErrorEventArgs()); return; }
-            if (!Deliver(data, from) && m_pendingId != -1 && udp == m_udp)
+            bool delivered;
+            try { delivered = Deliver(data, from); }
+            catch (Exception) { OnError?.Invoke(this, new SnmpmgrErrorEventArgs()); return; }   // a handler's fault must not end the program
+            if (!delivered && m_pendingId != -1 && udp == m_udp)
                 udp.BeginReceive(OnReceived, udp);
         }
 
