@@ -85,8 +85,7 @@ namespace DRADEVIO.OpenAPISDK.Common.Logging
 		{
 			//順番にログに書き込まれるべきである
 			m_JobQueue.Enqueue(message);
-			// Pulse under the lock wakes the writer if it waits. A pulse sent while the writer is
-			// still draining is lost, so that message waits for the next WriteLine.
+			// Pulse under the lock wakes the writer if it waits.
 			lock (syncObject)
 			{
 				Monitor.Pulse(syncObject);
@@ -168,8 +167,8 @@ namespace DRADEVIO.OpenAPISDK.Common.Logging
 				//コードを実行することをしばらく禁じ、オブジェクトのロックを取得する。
 				lock (syncObject)
 				{
-					//命令に来るまで待ち
-					Monitor.Wait(syncObject);
+					//命令に来るまで待ち（ロック外で積まれた分があれば待たない）
+					if (m_JobQueue.Count == 0) Monitor.Wait(syncObject);
 				}
 
 			}
