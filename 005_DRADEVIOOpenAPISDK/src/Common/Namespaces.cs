@@ -4,4 +4,3 @@ namespace DRADEVIO.OpenAPISDK.Security { }
 namespace DRADEVIO.OpenAPISDK.Common.Http { }
 namespace DRADEVIO.OpenAPISDK.BaseLayer.RequestSchema { }
 namespace DRADEVIO.OpenAPISDK.BaseLayer.ResponseSchema { }
-namespace DRADEVIO.OpenAPISDK.BaseLayer.DevRequest { }

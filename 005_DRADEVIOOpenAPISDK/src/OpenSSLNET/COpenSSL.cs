@@ -38,7 +38,7 @@ namespace DRADEVIO.OpenAPISDK.OpenSSLNET
             for (int i = 0; i < sizeof_short; i++)
             {
                 Marshal.StructureToPtr(rv[i], tmp, false);
-                tmp = (IntPtr)((int)tmp + Marshal.SizeOf(typeof(byte)));
+                tmp = (IntPtr)((long)tmp + Marshal.SizeOf(typeof(byte)));
             }
 
             // The length passed must equal the number of bytes written above, or OpenSSL would
@@ -101,7 +101,7 @@ namespace DRADEVIO.OpenAPISDK.OpenSSLNET
         public static extern IntPtr SSL_new(IntPtr ctx);
 
         //EXPORT SSL_METHOD *	SSLv23_method(void);
-        [DllImport(Ssleay)]
+        [DllImport(Ssleay, EntryPoint = "TLS_method")]
         public static extern IntPtr SSLv23_method();
         //EXPORT int	SSL_set_fd(SSL *s, int fd);
         [DllImport(Ssleay)]
@@ -113,10 +113,10 @@ namespace DRADEVIO.OpenAPISDK.OpenSSLNET
         [DllImport(Ssleay)]
         public static extern int SSL_set_cipher_list(IntPtr s, String str);
         //EXPORT char *	SSL_cipher_get_version(const SSL_CIPHER *c);
-        [DllImport(Ssleay)]
+        [DllImport(Ssleay, EntryPoint = "SSL_CIPHER_get_version")]
         public static extern String SSL_cipher_get_version(IntPtr c);
         //EXPORT X509 *	SSL_get_peer_certificate(const SSL *s);
-        [DllImport(Ssleay)]
+        [DllImport(Ssleay, EntryPoint = "SSL_get1_peer_certificate")]
         public static extern IntPtr SSL_get_peer_certificate(IntPtr ssl);
 
         //EXPORT int	SSL_accept(SSL *s);

@@ -223,10 +223,9 @@ namespace DRADEVIO.OpenAPISDK.BaseLayer.DevRequest
 
                         // ヘッダからConnectionのデータを取得
                         int intConn = recvedHeader.ToUpper().IndexOf("CONNECTION");
-                        // Adding 11 skips "CONNECTION" and its colon. If the header is missing,
-                        // IndexOf gives -1 and the substring starts at 10, so on a short or empty
-                        // header Substring throws.
-                        string recvedData = recvedHeader.Substring(intConn + 11);
+                        // Adding 11 skips "CONNECTION" and its colon. Without the header the
+                        // connection stays open (HTTP/1.1 keep-alive).
+                        string recvedData = intConn < 0 ? "" : recvedHeader.Substring(intConn + 11);
 
                         // 次の改行文字列までのデータを取得
                         int intEndCR = recvedData.IndexOf("\r\n");

@@ -8,7 +8,7 @@ using System.Xml.Schema;
 using System.Net;
 using System.Net.Sockets;
 using System.Threading;
-using DRADEVIO.OpenAPISDK.Common.SdkException;
+using SdkException = DRADEVIO.OpenAPISDK.Common.SdkException;
 using DRADEVIO.OpenAPISDK.Common.Logging;
 using DRADEVIO.OpenAPISDK.Common.Util;
 using DRADEVIO.OpenAPISDK.BaseLayer.DataModels;

@@ -516,9 +516,3 @@ namespace DRADEVIO.OpenAPISDK.BaseLayer.Discovery
 		#endregion
 	}
 }
-
-namespace DRADEVIO.OpenAPISDK.BaseLayer.Discovery
-{
-	// 仮: SDKBaseLibrary.cs がビルドに入るまで
-	public delegate int SEARCH_CALLBACK(object sender, cEventArgs_Search e);
-}
