@@ -81,6 +81,7 @@ namespace DRADEVIO.OpenAPISDK.Tests
 				XmlDocument fault = Client(port, false).Request("DevReqB", 0, 0, Xml("<DevReqB/>"));
 				Assert.Equal("Fault", fault.DocumentElement.LocalName);
 			}
+			Assert.Throws<SdkException>(() => Client(port, false).Request("DevReqA", 0, 0, Xml("<DevReqA/>")));
 		}
 
 		[Fact]
