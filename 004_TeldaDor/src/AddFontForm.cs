@@ -6,7 +6,7 @@ using System.Windows.Forms;
 using System.Diagnostics;
 using System.Text;
 
-using SeltaRa2Data;
+using KMFnt2Data;
 
 namespace TeldaDor{
 	/// <summary>

@@ -3,7 +3,7 @@ using System.Diagnostics;
 using System.Management;
 using System.Windows.Forms;
 using System.Drawing;
-using ZenraRel;
+using KMFnt2Data;
 
 namespace TeldaDor
 {

@@ -1,0 +1,169 @@
+using System;
+using System.Collections;
+
+namespace TeldaDor
+{
+	/// <summary>
+	/// 機器情報. Partial: the device SDK's members (ModelId and the product mode tests) are
+	/// added beside it by the SDK layer.
+	/// </summary>
+	public partial class FdDevInfo
+	{
+		/// <summary>
+		/// Attribute のビット. The files also write these bits as literals (1u, 2u, 4u, 8u, 16u,
+		/// 128u) and through MainForm.FDDBG_* (256u, 512u, 1024u); each bit has one meaning.
+		/// </summary>
+		public enum eAttribute : uint
+		{
+			laNew = 1,			// 登録済み(今回登録)
+			laManualAdd = 2,	// 使用中の機器 (current device, or the one given on the command line): not deletable
+			laSearch = 4,		// 探索結果から選択
+			laExist = 8,		// 登録済み(既存)
+			laDelete = 16,		// 削除対象
+			laConfirmed = 128,	// 機器情報取得済み
+			laSendJob = 256,	// 一括処理の対象に確認済み (MainForm.FDDBG_SDK_SENDJOB_DUMMY)
+			laConnected = 512,	// 接続済み (MainForm.FDDBG_SDK_SDK_SEARCH_DUMMY)
+			laLoggedIn = 1024	// ログイン済み (MainForm.FDDBG_SDK_SDK_CONNECT_DUMMY)
+		}
+
+		public uint Attribute;
+		public string IpAddress;
+		public string DnsName;
+		public string RegDevName;
+		public string MacAddress;
+		public string ModelName;
+		public string SysName;
+		public string SysOid;
+		public string GroupeName;
+		public string AdminPassword;
+		public bool SaveAdminPwd;
+		public string OpenApiLoginName;
+		public string OpenApiPassword;
+		public int OpenApiPortNum = 80;
+		public bool SaveOpenApiPwd;
+		public int RawPortNumber = 9100;
+		/// <summary>RAM / HDD installed (set from the device information)</summary>
+		public bool InstalledRam;
+		public bool InstalledHdd;
+
+		private ArrayList openApiVerInfoList = new ArrayList();	// FdDevVerInfo
+		private ArrayList pdlInfoList = new ArrayList();		// FdDevPdlInfo
+
+		public FdDevInfo()
+		{
+		}
+
+		/// <summary>
+		/// 既定のパスワードで初期化する
+		/// </summary>
+		public FdDevInfo(FdDefaultInfo f) : this()
+		{
+			if (f != null && f.DefaultOnOff)
+			{
+				AdminPassword = f.AdminPassword;
+				SaveAdminPwd = f.SaveAdminPwd;
+				OpenApiLoginName = f.OpenApiLoginName;
+				OpenApiPassword = f.OpenApiPassword;
+				SaveOpenApiPwd = f.SaveOpenApiPwd;
+			}
+		}
+
+		public bool IsInstalledRAM()
+		{
+			return InstalledRam;
+		}
+
+		public bool IsInstalledHdd()
+		{
+			return InstalledHdd;
+		}
+
+		/// <summary>
+		/// 複製 (lists included)
+		/// </summary>
+		public FdDevInfo CopyTo()
+		{
+			FdDevInfo d = (FdDevInfo)MemberwiseClone();
+			d.openApiVerInfoList = new ArrayList(openApiVerInfoList);
+			d.pdlInfoList = new ArrayList(pdlInfoList);
+			return d;
+		}
+
+		public ArrayList GetOpenApiVerInfoList()
+		{
+			return openApiVerInfoList;
+		}
+
+		public void AddOpenApiVerInfoList(int major, int minor)
+		{
+			openApiVerInfoList.Add(new FdDevVerInfo(major, minor));
+		}
+
+		public void ClearOpenApiVerInfoList()
+		{
+			openApiVerInfoList.Clear();
+		}
+
+		public void AddPdlInfoList(FdPdlType pdlType, FdCtrlType ctrlType)
+		{
+			pdlInfoList.Add(new FdDevPdlInfo(pdlType, ctrlType));
+		}
+
+		/// <summary>
+		/// PDLの制御方式 (Unknown when the device did not report the PDL)
+		/// </summary>
+		public FdCtrlType GetPdlCtrlType(FdPdlType pdlType)
+		{
+			foreach (FdDevPdlInfo p in pdlInfoList)
+			{
+				if (p.PdlType == pdlType)
+					return p.CtrlType;
+			}
+			return FdCtrlType.Unknown;
+		}
+
+		/// <summary>
+		/// 同じアドレス(IPアドレスまたはDNS名)の機器がリストにあるか
+		/// </summary>
+		public bool IsAddressInList(ArrayList list)
+		{
+			return FindSameAddress(list) != null;
+		}
+
+		private FdDevInfo FindSameAddress(ArrayList list)
+		{
+			if (list == null)
+				return null;
+			foreach (FdDevInfo d in list)
+			{
+				if ((!string.IsNullOrEmpty(IpAddress) && d.IpAddress == IpAddress)
+					|| (!string.IsNullOrEmpty(DnsName) && string.Compare(d.DnsName, DnsName, true) == 0))
+					return d;
+			}
+			return null;
+		}
+
+		/// <summary>
+		/// リストに追加する. An entry with the same address takes this device's values and
+		/// stays registered; otherwise a copy is appended as a new registration.
+		/// </summary>
+		public ArrayList SetList(ArrayList list)
+		{
+			if (list == null)
+				list = new ArrayList();
+			FdDevInfo same = FindSameAddress(list);
+			FdDevInfo d = CopyTo();
+			if (same != null)
+			{
+				d.Attribute = same.Attribute;
+				list[list.IndexOf(same)] = d;
+			}
+			else
+			{
+				d.Attribute = (uint)eAttribute.laNew;
+				list.Add(d);
+			}
+			return list;
+		}
+	}
+}
