@@ -192,8 +192,8 @@ namespace TeldaDor
 		/// </summary>
 		private void ChangeModeForm_Closing(object sender, System.ComponentModel.CancelEventArgs e)
 		{
-			// OKボタン未操作の場合のみ
-			if (bOkFlg == false)
+			// OKボタン未操作の場合のみ (Mono sets the OK button's DialogResult, and closes, before its Click handler runs)
+			if (bOkFlg == false && DialogResult != DialogResult.OK)
 			{
 				// Every other way of closing (Cancel, Esc, title bar) asks first; the default
 				// button is No, so Enter keeps the dialog open.

@@ -39,10 +39,9 @@ namespace DRADEVIO.OpenApiSDKv3.Outer
 		{
 		}
 
-		/// <summary>SDKの初期化: drops any session and sets the OpenAPI version used</summary>
+		/// <summary>SDKの初期化: the OpenAPI version used (an open session stays)</summary>
 		public void Initialize()
 		{
-			Disconnect();
 			m_Version = new ExVersion(1, 0, null);
 		}
 
