@@ -1378,6 +1378,7 @@ NxtChk:
 						eError = FdSDKIF.M3SDKConnect( fdInfo.m3_ISDKv2, fdDevInfo.IpAddress, fdDevInfo.OpenApiPortNum, userName, passWord);
 					} else {
 						System.Diagnostics.Trace.WriteLineIf(TrcSwitch.TraceInfo, "[MainForm.DevConnect] Connect To No Mirage3rd");
+						eError = FdSDKIF.SDKConnect(fdInfo.cls_lSDKv2, fdDevInfo, fullDevName, userName, passWord);
 					}
 					waitForm.Close();
 
@@ -1399,10 +1400,10 @@ chkresult:
 							userName, passWord, 
 							fdDevInfo.OpenApiPortNum,
 							bSave,
-							fdInfo.GetCurConDevInfo().RegDevName,
-							fdInfo.GetCurConDevInfo().ModelName,
-							fdInfo.GetCurConDevInfo().IpAddress,
-							fdInfo.GetCurConDevInfo().SysName,
+							fdDevInfo.RegDevName,
+							fdDevInfo.ModelName,
+							fdDevInfo.IpAddress,
+							fdDevInfo.SysName,
 							bSave );
 
 						if(openAPIPasswordForm.ShowDialog() == DialogResult.OK) {
@@ -1525,10 +1526,10 @@ chkresult:
 
 						PasswordSettingForm passwordSettingForm 
 							= new PasswordSettingForm( fdDevInfo.AdminPassword, bSave, 
-								fdInfo.GetCurConDevInfo().RegDevName,
-								fdInfo.GetCurConDevInfo().ModelName,
-								fdInfo.GetCurConDevInfo().IpAddress,
-								fdInfo.GetCurConDevInfo().SysName,
+								fdDevInfo.RegDevName,
+								fdDevInfo.ModelName,
+								fdDevInfo.IpAddress,
+								fdDevInfo.SysName,
 								bSave);
 
 						if(passwordSettingForm.ShowDialog() == DialogResult.OK) 
@@ -3851,11 +3852,10 @@ chkresult:
 		/// </summary>
 		/// <param name="cultureUI">CultureUI</param>
 		private static void CheckCultureUI(ref string cultureUI) {
-			// Keeps a supported two-letter code unchanged. "def" or anything else is replaced by
-			// the registry display language. A null value throws, the catch traces it, and
-			// cultureUI stays unchanged.
+			// Keeps a supported two-letter code unchanged. "def", a missing value or anything else
+			// is replaced by the registry display language.
 			try {
-				string tcultureUI = cultureUI.ToLower();
+				string tcultureUI = (cultureUI ?? "def").ToLower();
 				// The code is compared lower-cased and ordinal, so "EN" is accepted and kept as
 				// "EN".
 				if (string.CompareOrdinal(tcultureUI, "ja") == 0
