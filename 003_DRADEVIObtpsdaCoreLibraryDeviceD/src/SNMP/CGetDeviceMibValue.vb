@@ -12,7 +12,7 @@ Namespace SNMP
 Public Class CGetDeviceMibValue
 #Region "Constant Value"
 
-    Private Const OID_SYSOID As String = "1.3.6.1.2.1.1.2"
+    Private Const OID_SYSOID As String = "1.3.6.1.2.1.1.2.0"
     Private Const OID_SYSNAME As String = "1.3.6.1.2.1.1.5.0"
     Private Const OID_SYSLOCATION = "1.3.6.1.2.1.1.6.0"
     Private Const OID_SYSDESCR As String = "1.3.6.1.2.1.1.1.0"

@@ -1,5 +1,5 @@
 Imports DRADEVIO.bt.psa.v3.Library.Sdk2Snmp
-Imports DRADEVIO.bt.psa.v3.Library.Sdk2Snmp.Setting
+Imports DRADEVIO.bt.psda.Core.Library.SnmpLib
 Imports DRADEVIO.bt.psda.Core.DataContainer
 Imports DRADEVIO.bt.psda.Core.DataContainer.BeanDefine
 Imports DRADEVIO.bt.psda.Core.DeviceManager.Utility.DataConvert
