@@ -144,22 +144,24 @@ namespace TeldaDor
 		}
 
 		/// <summary>
-		/// リストに追加する. An entry with the same address takes this device's values and
-		/// stays registered; otherwise a copy is appended as a new registration.
+		/// リストに追加する. A device already in the list (same address) keeps its registration
+		/// and takes the model, system name and MAC address given here; another is appended as a
+		/// new registration. Returns the list to keep.
 		/// </summary>
 		public ArrayList SetList(ArrayList list)
 		{
 			if (list == null)
 				list = new ArrayList();
 			FdDevInfo same = FindSameAddress(list);
-			FdDevInfo d = CopyTo();
 			if (same != null)
 			{
-				d.Attribute = same.Attribute;
-				list[list.IndexOf(same)] = d;
+				if (ModelName != null) same.ModelName = ModelName;
+				if (SysName != null) same.SysName = SysName;
+				if (MacAddress != null) same.MacAddress = MacAddress;
 			}
 			else
 			{
+				FdDevInfo d = CopyTo();
 				d.Attribute = (uint)eAttribute.laNew;
 				list.Add(d);
 			}

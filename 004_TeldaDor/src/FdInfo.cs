@@ -144,22 +144,26 @@ namespace TeldaDor
 		}
 
 		/// <summary>
-		/// IDが追加待ちのリストにあるか. bConfirm: the entry being checked is not in the list yet,
-		/// so any match counts; otherwise the entry itself is in the list and a second one counts.
+		/// IDが追加待ちのリストにあるか (the pending entries of the add list or of the collective
+		/// add list). bConfirm: the entry being checked is not in the list yet, so any match
+		/// counts; otherwise the entry itself is in the list and a second one counts.
 		/// </summary>
 		public bool ExistLstFontID(int id, FdFileType fileType, bool bConfirm)
 		{
+			int limit = bConfirm ? 0 : 1;
+			return CountPendingId(devFontInfoList, id, fileType) > limit || CountPendingId(devFontInfoList2, id, fileType) > limit;
+		}
+
+		private static int CountPendingId(ArrayList list, int id, FdFileType fileType)
+		{
 			int n = 0;
-			foreach (ArrayList list in new ArrayList[] { devFontInfoList, devFontInfoList2 })
+			foreach (FdDevFontInfo f in list)
 			{
-				foreach (FdDevFontInfo f in list)
-				{
-					if (f.PdlType == FdPdlType.PCL5 && f.FileType == fileType && Math.Abs(f.Id) == id
-						&& (f.ExecFlags & FdExecFlags.Adding) != 0)
-						n++;
-				}
+				if (f.PdlType == FdPdlType.PCL5 && f.FileType == fileType && Math.Abs(f.Id) == id
+					&& (f.ExecFlags & FdExecFlags.Adding) != 0)
+					n++;
 			}
-			return n > (bConfirm ? 0 : 1);
+			return n;
 		}
 
 		/// <summary>

@@ -76,6 +76,31 @@ namespace TeldaDor.Tests
         }
 
         [Fact]
+        public void FontSettingRefusesAnIdPendingInTheListAndAsksForOneOnTheDevice()
+        {
+            string pcl = WriteFile("font2.sfp", "\x1B)s64W" + new string('\0', 64));
+            var fdInfo = InfoWithCurrentDevice();
+            fdInfo.DevFontInfoList.Add(new FdDevFontInfo { PdlType = FdPdlType.PCL5, FileType = FdFileType.Font, Id = -5, Name = "a.sfp", ExecFlags = FdExecFlags.Adding });
+            fdInfo.DevFontInfoList.Add(new FdDevFontInfo { PdlType = FdPdlType.PCL5, FileType = FdFileType.Font, Id = 7, Name = "Device font", Source = FdSource.Ram });
+            System.Collections.Generic.List<string> msgs;
+
+            using (var pending = RunFontSetting(fdInfo, pcl, 1, "5", out msgs))
+            {
+                Assert.NotEqual(DialogResult.OK, pending.DialogResult);
+                Assert.Contains(msgs, m => m.Contains(FdResource.GetString("TeldaDor_String_FSWarningMsg2")));
+            }
+            // the question about the device's ID is closed, i.e. cancelled: the dialog stays
+            using (var onDevice = RunFontSetting(fdInfo, pcl, 1, "7", out msgs))
+            {
+                Assert.NotEqual(DialogResult.OK, onDevice.DialogResult);
+                Assert.Contains(msgs, m => m.Contains(FdResource.GetString("TeldaDor_String_FSWarningMsg1")));
+            }
+            // automatic with no ID in the file: the next free one
+            using (var auto = RunFontSetting(fdInfo, pcl, 0, null, out msgs))
+                Assert.Equal("1", Ui.Find<TextBox>(auto, "FontIDTextBox").Text);
+        }
+
+        [Fact]
         public void FontFileFormatsAreToldApartByContent()
         {
             var lib = new KMFnt2Data.Fnt2Data();
@@ -144,7 +169,7 @@ namespace TeldaDor.Tests
                         Ui.Click(modal, "DetectRangeSettingOKButton");
                     });
                     Assert.True(badTried);
-                    Assert.Equal(1, Ui.Find<ListView>(form, "SearchRangeListView").Items.Count);
+                    Assert.Single(Ui.Find<ListView>(form, "SearchRangeListView").Items);
                     Ui.Click(form, "SearchRangeOKButton");
                     Assert.Equal(DialogResult.OK, form.DialogResult);
                 }

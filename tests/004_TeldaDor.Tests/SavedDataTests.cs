@@ -32,6 +32,9 @@ namespace TeldaDor.Tests
                 fdInfo.DefaultInfoToBinData();
                 fdInfo.BinData.SetFdDataToBinRegistryKey();
 
+                using (var key = Microsoft.Win32.Registry.CurrentUser.OpenSubKey(FdRegIO.RegistryKeyName))
+                    Assert.NotNull(key.GetValue("BinData2"));   // more than one 255-byte value
+
                 var next = new FdInfo();
                 next.BinData.GetFdDataToBinFile();
                 next.BinDataToDevInfoList();
