@@ -10,20 +10,18 @@ namespace TeldaDor
 	public partial class FdDevInfo
 	{
 		/// <summary>
-		/// Attribute のビット. The files also write these bits as literals (1u, 2u, 4u, 8u, 16u,
-		/// 128u) and through MainForm.FDDBG_* (256u, 512u, 1024u); each bit has one meaning.
+		/// Attribute のビット. The files also write the bits as literals, each with one meaning:
+		/// 1 laNew, 2 laManualAdd (the device in use: the current device, or the one given on the
+		/// command line), 4 picked from a search, 8 laExist, 16 laDelete, 128 device information
+		/// read, and through MainForm.FDDBG_*: 256 confirmed for the collective job, 512 connected,
+		/// 1024 logged in.
 		/// </summary>
 		public enum eAttribute : uint
 		{
 			laNew = 1,			// 登録済み(今回登録)
-			laManualAdd = 2,	// 使用中の機器 (current device, or the one given on the command line): not deletable
-			laSearch = 4,		// 探索結果から選択
+			laManualAdd = 2,	// 使用中の機器: not deletable
 			laExist = 8,		// 登録済み(既存)
-			laDelete = 16,		// 削除対象
-			laConfirmed = 128,	// 機器情報取得済み
-			laSendJob = 256,	// 一括処理の対象に確認済み (MainForm.FDDBG_SDK_SENDJOB_DUMMY)
-			laConnected = 512,	// 接続済み (MainForm.FDDBG_SDK_SDK_SEARCH_DUMMY)
-			laLoggedIn = 1024	// ログイン済み (MainForm.FDDBG_SDK_SDK_CONNECT_DUMMY)
+			laDelete = 16		// 削除対象
 		}
 
 		public uint Attribute;

@@ -19,7 +19,7 @@ namespace TeldaDor.Tests
                     Attribute = (uint)(FdDevInfo.eAttribute.laNew | FdDevInfo.eAttribute.laManualAdd) };
                 var dns = new FdDevInfo { RegDevName = "by name", DnsName = "localhost", Attribute = (uint)FdDevInfo.eAttribute.laExist };
                 var deleted = new FdDevInfo { RegDevName = "gone", IpAddress = "127.0.0.2", Attribute = (uint)FdDevInfo.eAttribute.laDelete };
-                var searched = new FdDevInfo { RegDevName = "search only", IpAddress = "127.0.0.3", Attribute = (uint)FdDevInfo.eAttribute.laSearch };
+                var searched = new FdDevInfo { RegDevName = "search only", IpAddress = "127.0.0.3", Attribute = 4u };   // picked from a search, not registered
                 fdInfo.DevInfoList.AddRange(new[] { dev, dns, deleted, searched });
                 fdInfo.DevSrchInfoList.Add(new FdDevSrchInfo { IPAddress = "127.0.0.1", SubnetMask = "255.0.0.0", Snmpv1ComName = "private", SnmpPortNum = 16100 });
                 fdInfo.DefaultInfo = new FdDefaultInfo { DefaultOnOff = true, OpenApiLoginName = "admin", OpenApiPassword = "pw", SaveOpenApiPwd = true,
