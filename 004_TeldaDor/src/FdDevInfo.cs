@@ -10,20 +10,18 @@ namespace TeldaDor
 	public partial class FdDevInfo
 	{
 		/// <summary>
-		/// Attribute のビット. The files also write these bits as literals (1u, 2u, 4u, 8u, 16u,
-		/// 128u) and through MainForm.FDDBG_* (256u, 512u, 1024u); each bit has one meaning.
+		/// Attribute のビット. The files also write the bits as literals, each with one meaning:
+		/// 1 laNew, 2 laManualAdd (the device in use: the current device, or the one given on the
+		/// command line), 4 picked from a search, 8 laExist, 16 laDelete, 128 device information
+		/// read, and through MainForm.FDDBG_*: 256 confirmed for the collective job, 512 connected,
+		/// 1024 logged in.
 		/// </summary>
 		public enum eAttribute : uint
 		{
 			laNew = 1,			// 登録済み(今回登録)
-			laManualAdd = 2,	// 使用中の機器 (current device, or the one given on the command line): not deletable
-			laSearch = 4,		// 探索結果から選択
+			laManualAdd = 2,	// 使用中の機器: not deletable
 			laExist = 8,		// 登録済み(既存)
-			laDelete = 16,		// 削除対象
-			laConfirmed = 128,	// 機器情報取得済み
-			laSendJob = 256,	// 一括処理の対象に確認済み (MainForm.FDDBG_SDK_SENDJOB_DUMMY)
-			laConnected = 512,	// 接続済み (MainForm.FDDBG_SDK_SDK_SEARCH_DUMMY)
-			laLoggedIn = 1024	// ログイン済み (MainForm.FDDBG_SDK_SDK_CONNECT_DUMMY)
+			laDelete = 16		// 削除対象
 		}
 
 		public uint Attribute;
@@ -144,22 +142,24 @@ namespace TeldaDor
 		}
 
 		/// <summary>
-		/// リストに追加する. An entry with the same address takes this device's values and
-		/// stays registered; otherwise a copy is appended as a new registration.
+		/// リストに追加する. A device already in the list (same address) keeps its registration
+		/// and takes the model, system name and MAC address given here; another is appended as a
+		/// new registration. Returns the list to keep.
 		/// </summary>
 		public ArrayList SetList(ArrayList list)
 		{
 			if (list == null)
 				list = new ArrayList();
 			FdDevInfo same = FindSameAddress(list);
-			FdDevInfo d = CopyTo();
 			if (same != null)
 			{
-				d.Attribute = same.Attribute;
-				list[list.IndexOf(same)] = d;
+				if (ModelName != null) same.ModelName = ModelName;
+				if (SysName != null) same.SysName = SysName;
+				if (MacAddress != null) same.MacAddress = MacAddress;
 			}
 			else
 			{
+				FdDevInfo d = CopyTo();
 				d.Attribute = (uint)eAttribute.laNew;
 				list.Add(d);
 			}
