@@ -111,6 +111,7 @@ namespace DeviceStandIn
                 try { data = udp.Receive(ref from); }
                 catch (ObjectDisposedException) { return; }
                 catch (SocketException) { if (udp.Client == null) return; continue; }
+                catch (NullReferenceException) { return; }   // closed before Receive began (Mono)
                 if (from.Address.GetAddressBytes()[0] != 127) continue;   // answers this machine only (127.0.0.0/8)
                 try
                 {
