@@ -1,0 +1,91 @@
+Imports System.IO
+Imports DRADEVIO.bt.psda.Core.DeviceManager.AppUtility
+Imports DRADEVIO.bt.psda.Core.DeviceManager.UI.Launcher
+Imports DRADEVIO.bt.psda.Core.DeviceManager.UI.UIEvent
+Imports DRADEVIO.bt.psda.Core.DeviceManager.plugin.loader.proxyclass
+
+''' <summary>起動処理を画面を出さずに走らせる (MyApplication.OnCreateMainForm を呼ぶ)</summary>
+Friend Class StartUp
+    Inherits Global.DRADEVIO.bt.psda.Core.DeviceManager.My.MyApplication
+
+    Public Function CreateMainForm() As Form
+        OnCreateMainForm()
+        Return MainForm
+    End Function
+End Class
+
+Public Class MainWindowTests
+
+    <Fact>
+    Public Sub StartCreatesTheAppObjectAndTheLauncherListsDevicesAndPluginActions()
+        TestPlugin.Install()
+        Try
+            Dim app = TestApp.FreshStart()
+            Dim device = app.GetNewDevice()
+            device.SetValue("RegistrationName", "Printer 1")
+            device.SetValue("HostAddress", "127.0.0.1")
+            app.DeviceList.Add(device)
+            Dim hidden = app.GetNewDevice()
+            hidden.SetValue("Visible", False)
+            app.DeviceList.Add(hidden)
+            app.SaveDeviceList()
+            MyApp = Nothing
+
+            Using main = New StartUp().CreateMainForm()
+                Assert.IsType(Of DRADEVIO.bt.psda.Core.DeviceManager.UI.MDIMain.MDIMainForm)(main)
+            End Using
+            Assert.NotNull(MyApp)
+            Assert.Equal(2, MyApp.DeviceList.Count)
+            Assert.Equal("test", MyApp.ManifestList(0).id)
+
+            Using launcher As New LauncherView
+                ' 表示しない設定のデバイスは出ない
+                Assert.Equal(1, launcher.DeviceListView.Items.Count)
+                Assert.Equal("Printer 1", launcher.DeviceListView.Items(0).Text)
+                ' point="launcher" のアクションだけがボタンになる
+                Assert.Equal(1, launcher.ActionToolStrip.Items.Count)
+                Dim button = launcher.ActionToolStrip.Items(0)
+                Assert.Equal("Run(&1)", button.Text)
+                Assert.False(button.Enabled)
+
+                Dim launched As CLaunchEvent = Nothing
+                AddHandler launcher.OnLaunchEventHandler, Sub(s, e) launched = e
+                launcher.Show()
+                launcher.DeviceListView.Items(0).Selected = True
+                Application.DoEvents()
+                Assert.True(button.Enabled)
+                button.PerformClick()
+                Assert.Equal("Run", launched.Action.id)
+                Assert.Equal(device.GetValueAsString("Key"), launched.SelectedDeviceList(0))
+            End Using
+        Finally
+            TestPlugin.Uninstall()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub IdleWatcherFiresAfterItsTimeoutAndNotBeforeAndInputRestartsIt()
+        Dim fired As Integer = 0
+        Dim watcher As New CTimeOutWatcher(1, Sub() fired += 1)
+        Dim pump = Sub(ms As Integer)
+                       Dim t = DateTime.Now.AddMilliseconds(ms)
+                       While DateTime.Now < t
+                           Application.DoEvents()
+                           Threading.Thread.Sleep(10)
+                       End While
+                   End Sub
+        watcher.Start()
+        pump(700)
+        ' マウスの動きで計り直す
+        watcher.PreFilterMessage(Message.Create(IntPtr.Zero, &H200, IntPtr.Zero, IntPtr.Zero))
+        pump(700)
+        Assert.Equal(0, fired)
+        pump(800)
+        Assert.Equal(1, fired)
+        ' 一度知らせたら止まる
+        pump(1200)
+        Assert.Equal(1, fired)
+        watcher.StopMonitor()
+    End Sub
+
+End Class
