@@ -9,6 +9,9 @@ Partial Public Class MDIMainForm
 
     Private m_OnMainFormClosing As Boolean = False
 
+    ''' <summary>プログラムのヘルプファイル</summary>
+    Public Const HELP_FILE As String = "DeviceManager.chm"
+
     ''' <summary>
     ''' メインフォームが現在クローズ処理中か否かを取得する
     ''' </summary>
@@ -151,6 +154,8 @@ Partial Public Class MDIMainForm
 
         '共通設定の適用
         UIUtility.CCommonUI.InitFormCommonUi(Me, Me.ToolTip1)
+        'ヘルプファイル (プログラムと同じフォルダ)
+        Me.HelpProvider1.HelpNamespace = IO.Path.Combine(Application.StartupPath, HELP_FILE)
 
         '閉じる、を設定
         Me.ExitNotifyMenuItem.Text = Me.FileExitMenu.Text
@@ -593,14 +598,9 @@ Partial Public Class MDIMainForm
         ' copied from launcher
         '選択されたデバイスリストからObjectIDのリストを作成
         Dim selectedDevices As New Specialized.StringCollection
-        Dim OSver As String
-        Dim sysOid As String
         For Each b1 As Bean In devicelist
             Dim onelist As New List(Of Bean)
             onelist.Add(b1)
-
-            sysOid = b1.GetValueAsString("sysObjectID")
-            OSver = b1.GetValueAsBean("OpenAPI").GetValueAsString("OpenApiVersionList")
 
             ' A device counts as a target when IsTarget accepts it alone in a one-item list. Its
             ' Key is what gets passed on.
@@ -796,7 +796,7 @@ Partial Public Class MDIMainForm
             End If
         Next
 
-        Dim optionDialog As New UI.AppOptionUI.GeneralOptionDialog
+        Dim optionDialog As UI.AppOptionUI.GeneralOptionDialog = Nothing
         Try
             optionDialog = New UI.AppOptionUI.GeneralOptionDialog
             ' Exit Sub still runs the Finally, so the launcher is refreshed on Cancel too.
@@ -908,6 +908,8 @@ Partial Public Class MDIMainForm
                 ' The exit handler is attached before the operator is added to the running list
                 ' and executed. This way an exit raised during ExecuteAction is not missed.
                 AddHandler FPL.OnExitOperator, AddressOf onPluginOperatorExit
+                '機器アクセスをアクセス履歴に記録する
+                AddHandler FPL.OnAccessEvent, Sub(s, ev) UI.AccessHistory.AccessHistoryWindow.AddHistory(Action, ev)
                 'リストに入れて実行中であることを伝える
                 MyApp.RunningOperationList.Add(FPL)
                 ' Each operator gets its own access-info bean. All operators share the same
@@ -970,7 +972,7 @@ Partial Public Class MDIMainForm
 
     ''' <summary>
     ''' 実行中のオペレーター終了のイベントを受け取る
-    ''' 実行中のオペレーターリストから除外するだけ
+    ''' 実行中のオペレーターリストからは CPluginOperator が除外する。ここではシャットダウン抑止のリストだけ更新する
     ''' </summary>
     ''' <param name="sender"></param>
     ''' <param name="e"></param>
@@ -1040,7 +1042,7 @@ Partial Public Class MDIMainForm
     ''' IsLocalFileManagement set to False.
     ''' </summary>
     Private Sub FileDeviceMenu_DropDownOpened(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles FileDeviceMenu.DropDownOpened
-        'デバイスが１件以上、ローカルファイルアクセスの場合はエクスポートできる
+        'ローカルファイル管理でないデバイスが１件以上あればエクスポートできる
         Dim FileCount As Integer = 0
         For Each item As Bean In MyApp.DeviceList
             If item.GetValueAsBoolean("IsLocalFileManagement") = False Then
@@ -1126,9 +1128,8 @@ Partial Public Class MDIMainForm
             End If
 
             ' PBT_APMQUERYSUSPEND asks whether the system may suspend. Setting the result to
-            ' BROADCAST_QUERY_DENY refuses it. `And` evaluates both sides, so WParam is read for
-            ' every message once the list is non-empty.
-            If m.Msg = WM_POWERBROADCAST And m.WParam.ToInt32() = PBT_APMQUERYSUSPEND Then
+            ' BROADCAST_QUERY_DENY refuses it. WParam is read only for WM_POWERBROADCAST.
+            If m.Msg = WM_POWERBROADCAST AndAlso m.WParam.ToInt64() = PBT_APMQUERYSUSPEND Then
                 m.Result = New IntPtr(BROADCAST_QUERY_DENY)
                 Return
             End If
