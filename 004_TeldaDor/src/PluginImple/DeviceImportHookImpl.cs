@@ -74,7 +74,7 @@ namespace TeldaDor.PluginImple
         {
             m_AppContext = AppContext;
             m_NewDeviceSeed = NewDeviceSeed;
-            m_PluginFolder = AppContext.GetValueAsString("pluginid");
+            m_PluginFolder = AppContext.GetValueAsString("PluginFolder");
             return true;
         }
 
