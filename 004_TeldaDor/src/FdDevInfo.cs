@@ -21,7 +21,8 @@ namespace TeldaDor
 			laNew = 1,			// 登録済み(今回登録)
 			laManualAdd = 2,	// 使用中の機器: not deletable
 			laExist = 8,		// 登録済み(既存)
-			laDelete = 16		// 削除対象
+			laDelete = 16,		// 削除対象
+			laSendJob = 256
 		}
 
 		public uint Attribute;

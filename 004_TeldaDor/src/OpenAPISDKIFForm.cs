@@ -35,6 +35,9 @@ namespace TeldaDor
 		/// <summary>one event a font/form the job could not add or delete</summary>
 		public event ErrorJobToDeviceDelegete ErrorJobEvent;
 
+		/// <summary>the plug-in's bulk delete sets it (the collective lists are chosen by MainForm.startupMode)</summary>
+		public bool IsBulkProcess;
+
 		private static Thread s_thread;
 
 		private System.Windows.Forms.Label MessageLabel;

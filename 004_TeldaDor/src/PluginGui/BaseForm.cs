@@ -221,7 +221,7 @@ namespace TeldaDor.PluginGui
         /// <returns>成功(true)/失敗(false)</returns>
         private bool showAdminPassSettingForm(FdDevInfo fdDevInfo)
         {
-            FdDataMgr.E_ATTRIBUTE devType = fdDevInfo.Attribute;
+            FdDataMgr.E_ATTRIBUTE devType = (FdDataMgr.E_ATTRIBUTE)fdDevInfo.Attribute;
 
             // The dialog starts from fdDevInfo's password, but the device name, model and address
             // it shows come from fdInfo.GetCurConDevInfo().
@@ -336,7 +336,7 @@ namespace TeldaDor.PluginGui
                     {
                         iLoginCount++;
 
-                        FdDataMgr.E_ATTRIBUTE devType = fdDevInfo.Attribute;
+                        FdDataMgr.E_ATTRIBUTE devType = (FdDataMgr.E_ATTRIBUTE)fdDevInfo.Attribute;
                         OpenAPIPasswordForm PWForm
                                  // GUIｸﾞﾙｰﾌﾟ名対応            
                     = new OpenAPIPasswordForm(sName, sPwd, fdDevInfo.OpenApiPortNum, true,
@@ -541,8 +541,8 @@ namespace TeldaDor.PluginGui
                         //SSL無効時は取得しない
                         if (cls_lSDKv2.Get_DevSSLCertificate(ref data, ref iRetVal) == 1)
                         {
-                            FSSLWarning.txtName.Text = data.tbsCertificateInf.Issuer;
-                            FSSLWarning.txtIssuerName.Text = data.tbsCertificateInf.Subject;
+                            FSSLWarning.txtName.Text = data.tbsCertificateInf.Subject;
+                            FSSLWarning.txtIssuerName.Text = data.tbsCertificateInf.Issuer;
                             // The period is shown as "notBefore - notAfter". When the certificate
                             // query does not return 1, these fields stay blank but the dialog is
                             // still shown.

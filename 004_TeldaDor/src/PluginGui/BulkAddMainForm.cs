@@ -264,6 +264,7 @@ namespace TeldaDor.PluginGui
             myFormResourceSetting();
 			// 起動形態の設定
 			BaseForm.startupMode = Common.StartupMode.AddCollectively;
+			MainForm.startupMode = MainForm.StartupMode.AddCollectively;
 
 			// The device list must exist before the list views are built in SetDataTuGui, since
 			// row Tags index into it.
@@ -293,7 +294,7 @@ namespace TeldaDor.PluginGui
             {
                 this.AddFontFormRegDeviceListView.Items[i].Checked = true;
             }
-            this.UpdateEnableControlAddCollectivelyModeTab(Common.CheckChange.Normal);
+            this.UpdateEnableControlAddCollectivelyModeTab(MainForm.CheckChange.Normal);
 
         }
 
@@ -309,7 +310,7 @@ namespace TeldaDor.PluginGui
             {
                 this.AddFontFormRegDeviceListView.Items[i].Checked = false;
             }
-            this.UpdateEnableControlAddCollectivelyModeTab(Common.CheckChange.Normal);
+            this.UpdateEnableControlAddCollectivelyModeTab(MainForm.CheckChange.Normal);
         }
 
 
@@ -344,7 +345,7 @@ namespace TeldaDor.PluginGui
                 }
             }
             //　解体登録タブの表示を更新
-            this.UpdateEnableControlAddCollectivelyModeTab(Common.CheckChange.Normal);
+            this.UpdateEnableControlAddCollectivelyModeTab(MainForm.CheckChange.Normal);
             fontSettingForm.Dispose();
         }
 
@@ -382,7 +383,7 @@ namespace TeldaDor.PluginGui
                     InitializeAddCollectivelyModeAddFontFormListView();
                 }
                 //　解体登録タブの表示を更新
-                this.UpdateEnableControlAddCollectivelyModeTab(Common.CheckChange.Normal);
+                this.UpdateEnableControlAddCollectivelyModeTab(MainForm.CheckChange.Normal);
                 fontSettingForm.Dispose();
             }
         }
@@ -414,7 +415,7 @@ namespace TeldaDor.PluginGui
                 }
                 //　フォント／フォーム一時登録リストビューの更新
                 InitializeAddCollectivelyModeAddFontFormListView();
-                this.UpdateEnableControlAddCollectivelyModeTab(Common.CheckChange.Normal);
+                this.UpdateEnableControlAddCollectivelyModeTab(MainForm.CheckChange.Normal);
 
                 //　フォント／フォームの登録可能最大件数を下回った時は登録ボタンを使用可能とする
                 if (this.AddFontFormListView.Items.Count < maxList)
@@ -487,7 +488,7 @@ namespace TeldaDor.PluginGui
             }
 
 			// 解体登録タブの更新
-			this.UpdateEnableControlAddCollectivelyModeTab(Common.CheckChange.Normal);
+			this.UpdateEnableControlAddCollectivelyModeTab(MainForm.CheckChange.Normal);
 
 			openFileDialog.Dispose();
 
@@ -542,7 +543,7 @@ namespace TeldaDor.PluginGui
             }
 
 			// 解体登録タブの更新
-			this.UpdateEnableControlAddCollectivelyModeTab(Common.CheckChange.Normal);
+			this.UpdateEnableControlAddCollectivelyModeTab(MainForm.CheckChange.Normal);
 
 			saveFileDialog.Dispose();
         }
@@ -692,7 +693,7 @@ namespace TeldaDor.PluginGui
 				}
 
 				// 画面更新
-				this.UpdateEnableControlAddCollectivelyModeTab(Common.CheckChange.Normal);
+				this.UpdateEnableControlAddCollectivelyModeTab(MainForm.CheckChange.Normal);
 
 				bool bOneDeviceSuccessful = false;
 				//　適用対象のデバイスをチェック
@@ -744,12 +745,12 @@ namespace TeldaDor.PluginGui
 					{	
 						//　未選択
 						((FdDevInfo)this.fdInfo.DevInfoList[index]).Attribute &= ~256u;
-						EndDeviceAccess(fdDev, 1);
+						EndDeviceAccess(fdDev, 1, "", "");
 						fdAddDevInfos.Remove(fdDev);
 					}
 					else
 					{
-						MultiEndDeviceAccess(fdAddDevInfos, 1);
+						MultiEndDeviceAccess(fdAddDevInfos, 1, "", "");
 						return;
 					}
 				}
@@ -757,7 +758,7 @@ namespace TeldaDor.PluginGui
 				//　対象となる機器がなかった場合
 				if (bOneDeviceSuccessful == false)
 				{
-					MultiEndDeviceAccess(fdAddDevInfos, 1);
+					MultiEndDeviceAccess(fdAddDevInfos, 1, "", "");
 					return;
 				}
 
@@ -841,13 +842,13 @@ namespace TeldaDor.PluginGui
 										dev.Attribute &= ~FdFlags.Selected;
 									}
 								}
-								EndDeviceAccess( fdDev, 2 );
+								EndDeviceAccess( fdDev, 2, "", "" );
 							}
 							else
 							{
 								Trace.WriteLineIf(BaseForm.TrcSwitch.TraceInfo,
 									"[AddFontForm.AddFontFormCollectButtonClick] Success to add font/form.");
-								EndDeviceAccess( fdDev, 0 );
+								EndDeviceAccess( fdDev, 0, "", "" );
 							}
 							fdDev.Attribute &= ~FdFlags.Selected;
 						}
@@ -880,7 +881,7 @@ namespace TeldaDor.PluginGui
 					}
 					// Cancelling the confirm window ends access on every device that was kept,
 					// with mode 0.
-					MultiEndDeviceAccess(fdAddDevInfos, 0);
+					MultiEndDeviceAccess(fdAddDevInfos, 0, "", "");
 				}
 
 				fontForm.Dispose();
@@ -909,7 +910,7 @@ namespace TeldaDor.PluginGui
             try
             {
                 // 画面更新
-                this.UpdateEnableControlAddCollectivelyModeTab(Common.CheckChange.Normal);
+                this.UpdateEnableControlAddCollectivelyModeTab(MainForm.CheckChange.Normal);
 
                 // Clicking the same column twice resets the static to -1, which the comparer reads
                 // as a descending sort, so repeated clicks switch the order.
@@ -940,7 +941,7 @@ namespace TeldaDor.PluginGui
             try
             {
                 // 画面更新
-                this.UpdateEnableControlAddCollectivelyModeTab(Common.CheckChange.Normal);
+                this.UpdateEnableControlAddCollectivelyModeTab(MainForm.CheckChange.Normal);
             }
             catch (Exception exp)
             {
@@ -959,7 +960,7 @@ namespace TeldaDor.PluginGui
             try
             {
                 // 画面更新
-                this.UpdateEnableControlAddCollectivelyModeTab(Common.CheckChange.Normal);
+                this.UpdateEnableControlAddCollectivelyModeTab(MainForm.CheckChange.Normal);
 
                 if (AddCollectivelyDeviceListClickColumn == e.Column)
                     AddCollectivelyDeviceListClickColumn = -1;
@@ -988,7 +989,7 @@ namespace TeldaDor.PluginGui
             try
             {
                 // 画面更新
-                this.UpdateEnableControlAddCollectivelyModeTab(Common.CheckChange.Normal);
+                this.UpdateEnableControlAddCollectivelyModeTab(MainForm.CheckChange.Normal);
             }
             catch (Exception exp)
             {
@@ -1006,19 +1007,19 @@ namespace TeldaDor.PluginGui
         {
             try
             {
-                Common.CheckChange eCheckChange = Common.CheckChange.Normal;
+                MainForm.CheckChange eCheckChange = MainForm.CheckChange.Normal;
                 // CheckedItems does not yet reflect e.NewValue, so a count of 1 while unchecking
                 // means the list is about to have none checked, and a count of 0 while checking
                 // means this is the first check.
                 if (e.NewValue == CheckState.Unchecked
                     && AddFontFormRegDeviceListView.CheckedItems.Count == 1)
                 {
-                    eCheckChange = Common.CheckChange.Off;
+                    eCheckChange = MainForm.CheckChange.Off;
                 }
                 else if (e.NewValue == CheckState.Checked
                     && AddFontFormRegDeviceListView.CheckedItems.Count == 0)
                 {
-                    eCheckChange = Common.CheckChange.On;
+                    eCheckChange = MainForm.CheckChange.On;
                 }
                 // 画面更新
                 this.UpdateEnableControlAddCollectivelyModeTab(eCheckChange);
@@ -1032,7 +1033,7 @@ namespace TeldaDor.PluginGui
 
         private void AddFontFormRegDeviceListView_Enter(object sender, System.EventArgs e)
         {
-            this.UpdateEnableControlAddCollectivelyModeTab(Common.CheckChange.Normal);
+            this.UpdateEnableControlAddCollectivelyModeTab(MainForm.CheckChange.Normal);
         }
         #endregion イベントハンドラ
         #region プライベートメソッド
@@ -1053,7 +1054,7 @@ namespace TeldaDor.PluginGui
             //　フォント／フォーム一時登録リストビューの作成
             this.InitializeAddCollectivelyModeAddFontFormListView();
             //　解体登録タブの表示を更新
-            this.UpdateEnableControlAddCollectivelyModeTab(Common.CheckChange.Normal);
+            this.UpdateEnableControlAddCollectivelyModeTab(MainForm.CheckChange.Normal);
         }
 
 
@@ -1162,7 +1163,7 @@ namespace TeldaDor.PluginGui
         /// 解体登録タブのコントロールの表示を変更します。
         /// </summary>
         /// <param name="eCheckChange">登録デバイスリストのチェック状態が変わった時の状態変数</param>
-        private void UpdateEnableControlAddCollectivelyModeTab(Common.CheckChange eCheckChange)
+        private void UpdateEnableControlAddCollectivelyModeTab(MainForm.CheckChange eCheckChange)
         {
             // フォント／フォームリストビューが選択状態か
             ListView.SelectedListViewItemCollection slviciRegDev
@@ -1224,12 +1225,12 @@ namespace TeldaDor.PluginGui
             // ItemCheck fires before CheckedItems changes, so Off and On carry the state that is
             // about to apply: Off when the last check is being removed, On when the first is being
             // added.
-            if (eCheckChange == Common.CheckChange.Off)				//　最後のチェックを外した場合
+            if (eCheckChange == MainForm.CheckChange.Off)				//　最後のチェックを外した場合
             {
                 this.AddFontFormCollectButtobutton.Enabled = false;
             }
             else if (isSelect == true										//　経過に関係なくチェックがつくなら
-                     || (eCheckChange == Common.CheckChange.On       	//　最初のデバイスにチェックなら
+                     || (eCheckChange == MainForm.CheckChange.On       	//　最初のデバイスにチェックなら
                          && 0 < this.AddFontFormListView.Items.Count))	//　かつフォント・フォームが１つ以上登録されているならTrue
             {
                 this.AddFontFormCollectButtobutton.Enabled = true;

@@ -248,6 +248,7 @@ namespace TeldaDor.PluginGui
 
       //起動モードを保持
       BaseForm.startupMode = StartupMode.DeleteCollectively;
+      MainForm.startupMode = MainForm.StartupMode.DeleteCollectively;
 
 
       // デバイス情報リストを作成
@@ -276,7 +277,7 @@ namespace TeldaDor.PluginGui
       {
         this.DeleteFontFormRegDeviceListView.Items[i].Checked = true;
       }
-      this.UpdateEnableControlDelCollectivelyModeTab(TeldaDor.Common.CheckChange.On, false, false);
+      this.UpdateEnableControlDelCollectivelyModeTab(MainForm.CheckChange.On, false, false);
     }
 
     /// <summary>
@@ -288,7 +289,7 @@ namespace TeldaDor.PluginGui
       {
         this.DeleteFontFormRegDeviceListView.Items[i].Checked = false;
       }
-      this.UpdateEnableControlDelCollectivelyModeTab(TeldaDor.Common.CheckChange.Off, false, false);
+      this.UpdateEnableControlDelCollectivelyModeTab(MainForm.CheckChange.Off, false, false);
     }
 
     /// <summary>
@@ -300,7 +301,7 @@ namespace TeldaDor.PluginGui
       {
         this.DeleteFontFormListView.Items[i].Checked = true;
       }
-      this.UpdateEnableControlDelCollectivelyModeTab(TeldaDor.Common.CheckChange.On, true, false);
+      this.UpdateEnableControlDelCollectivelyModeTab(MainForm.CheckChange.On, true, false);
     }
 
     /// <summary>
@@ -312,7 +313,7 @@ namespace TeldaDor.PluginGui
       {
         this.DeleteFontFormListView.Items[i].Checked = false;
       }
-      this.UpdateEnableControlDelCollectivelyModeTab(TeldaDor.Common.CheckChange.Off, true, false);
+      this.UpdateEnableControlDelCollectivelyModeTab(MainForm.CheckChange.Off, true, false);
     }
 
     /// <summary>
@@ -461,7 +462,7 @@ namespace TeldaDor.PluginGui
             this.InitializeDelCollectivelyModeDelFontFormListView();
 
             // 「実行」ボタンの使用可・不可を切り替える
-            this.UpdateEnableControlDelCollectivelyModeTab(TeldaDor.Common.CheckChange.Normal, false, false);
+            this.UpdateEnableControlDelCollectivelyModeTab(MainForm.CheckChange.Normal, false, false);
             // Returns early, skipping the shared ClearCurConDevInfo and button update below. The
             // finally block still runs and releases the lock.
             return;
@@ -473,7 +474,7 @@ namespace TeldaDor.PluginGui
         this.fdInfo.ClearCurConDevInfo();
 
           // 「実行」ボタンの使用可・不可を切り替える
-          this.UpdateEnableControlDelCollectivelyModeTab(TeldaDor.Common.CheckChange.Normal, false, false);
+          this.UpdateEnableControlDelCollectivelyModeTab(MainForm.CheckChange.Normal, false, false);
 
         }
       }
@@ -538,7 +539,7 @@ namespace TeldaDor.PluginGui
       }
 
         // 「実行」ボタンの使用可・不可を切り替える
-        this.UpdateEnableControlDelCollectivelyModeTab(TeldaDor.Common.CheckChange.Normal, false, false);
+        this.UpdateEnableControlDelCollectivelyModeTab(MainForm.CheckChange.Normal, false, false);
 
         // Not reached if an exception is thrown above, so the dialog is then left undisposed.
         OFDialog.Dispose();
@@ -939,7 +940,7 @@ namespace TeldaDor.PluginGui
     try
     {
       // 「実行」ボタンの使用可・不可を切り替える
-      this.UpdateEnableControlDelCollectivelyModeTab(TeldaDor.Common.CheckChange.Normal, false, true);
+      this.UpdateEnableControlDelCollectivelyModeTab(MainForm.CheckChange.Normal, false, true);
 
       // Clicking the same column twice sets the field to -1, which the comparer reads as
       // descending order. A third click stores the column again and sorts ascending, so the
@@ -966,7 +967,7 @@ namespace TeldaDor.PluginGui
       try
       {
         // 「実行」ボタンの使用可・不可を切り替える
-        this.UpdateEnableControlDelCollectivelyModeTab(TeldaDor.Common.CheckChange.Normal, false, false);
+        this.UpdateEnableControlDelCollectivelyModeTab(MainForm.CheckChange.Normal, false, false);
 
         // Toggles between the clicked column and -1 so that repeated clicks on one header
         // alternate the sort direction in DeleteFontFormListViewItemComparer.
@@ -992,7 +993,7 @@ namespace TeldaDor.PluginGui
       try
       {
         // 「実行」ボタンの使用可・不可を切り替える
-        this.UpdateEnableControlDelCollectivelyModeTab(TeldaDor.Common.CheckChange.Normal, false, true);
+        this.UpdateEnableControlDelCollectivelyModeTab(MainForm.CheckChange.Normal, false, true);
       }
       catch (System.Exception es)
       {
@@ -1008,7 +1009,7 @@ namespace TeldaDor.PluginGui
       try
       {
         // 「実行」ボタンの使用可・不可を切り替える
-        this.UpdateEnableControlDelCollectivelyModeTab(TeldaDor.Common.CheckChange.Normal, false, false);
+        this.UpdateEnableControlDelCollectivelyModeTab(MainForm.CheckChange.Normal, false, false);
       }
       catch (System.Exception es)
       {
@@ -1024,7 +1025,7 @@ namespace TeldaDor.PluginGui
       try
       {
         // リストビューのチェック項目の状態が変わったかのフラグの初期化
-        TeldaDor.Common.CheckChange eChanged = TeldaDor.Common.CheckChange.Normal;
+        MainForm.CheckChange eChanged = MainForm.CheckChange.Normal;
 
         // 1項目のみチェックのとき全選択ボタンと全解除ボタンを切り替える
         if ((e.NewValue == System.Windows.Forms.CheckState.Unchecked)
@@ -1032,14 +1033,14 @@ namespace TeldaDor.PluginGui
         {
           // ItemCheck fires before CheckedItems is updated. A count of 1 while unchecking means
           // the last checked item is being cleared.
-          eChanged = TeldaDor.Common.CheckChange.Off;
+          eChanged = MainForm.CheckChange.Off;
         }
         else if ((e.NewValue == System.Windows.Forms.CheckState.Checked)
           && (this.DeleteFontFormRegDeviceListView.CheckedItems.Count == 0))
         {
           // A count of 0 while checking means the first item is being checked; CheckedItems does
           // not include it yet.
-          eChanged = TeldaDor.Common.CheckChange.On;
+          eChanged = MainForm.CheckChange.On;
         }
 
         // 「実行」ボタンの使用可・不可を切り替える
@@ -1065,7 +1066,7 @@ namespace TeldaDor.PluginGui
     /// </summary>
     private void DeleteFontFormListView_Enter(object sender, System.EventArgs e)
     {
-      this.UpdateEnableControlDelCollectivelyModeTab(TeldaDor.Common.CheckChange.Normal, false, false);
+      this.UpdateEnableControlDelCollectivelyModeTab(MainForm.CheckChange.Normal, false, false);
     }
 
     /// <summary>
@@ -1076,7 +1077,7 @@ namespace TeldaDor.PluginGui
       try
       {
         // リストビューのチェック項目の状態が変わったかのフラグの初期化
-        TeldaDor.Common.CheckChange eChanged = TeldaDor.Common.CheckChange.Normal;
+        MainForm.CheckChange eChanged = MainForm.CheckChange.Normal;
 
         // 1項目のみチェックのとき全選択ボタンと全解除ボタンを切り替える
         // （フォント側のみ）
@@ -1085,12 +1086,12 @@ namespace TeldaDor.PluginGui
         {
           // The count is taken before the change, the same as for the device list: unchecking with
           // a count of 1 leaves nothing checked.
-          eChanged = TeldaDor.Common.CheckChange.Off;
+          eChanged = MainForm.CheckChange.Off;
         }
         else if (e.NewValue == System.Windows.Forms.CheckState.Checked
           && DeleteFontFormListView.CheckedItems.Count == 0)
         {
-          eChanged = TeldaDor.Common.CheckChange.On;
+          eChanged = MainForm.CheckChange.On;
         }
 
         // 削除を実行ボタンの使用可・不可を切り替える
@@ -1170,7 +1171,7 @@ namespace TeldaDor.PluginGui
           tmpLvItem.Tag = i;
         }
         // 「実行」ボタンの使用可・不可を切り替える
-        UpdateEnableControlDelCollectivelyModeTab(TeldaDor.Common.CheckChange.Normal, false, false);
+        UpdateEnableControlDelCollectivelyModeTab(MainForm.CheckChange.Normal, false, false);
       }
       catch(System.Exception er)
       {
@@ -1266,7 +1267,7 @@ namespace TeldaDor.PluginGui
     /// <summary>
     /// 「接続で一括削除[プリンタ,フォント]」タブの各コントロールの使用可・不可を切り替える
     /// </summary>
-    private void UpdateEnableControlDelCollectivelyModeTab(TeldaDor.Common.CheckChange eCheckChange,
+    private void UpdateEnableControlDelCollectivelyModeTab(MainForm.CheckChange eCheckChange,
                                                            bool bCheckFont, bool bDevListFlg)
     {
       try
@@ -1304,11 +1305,11 @@ namespace TeldaDor.PluginGui
           // During ItemCheck the new check is not yet visible. bCheckFont with On treats a font
           // item as checked, and !bCheckFont with On treats a device item as checked, so the
           // button reflects the pending state.
-          if (langItem.Checked || (bCheckFont && (eCheckChange == TeldaDor.Common.CheckChange.On)))
+          if (langItem.Checked || (bCheckFont && (eCheckChange == MainForm.CheckChange.On)))
           {
             foreach (ListViewItem devItem in this.DeleteFontFormRegDeviceListView.Items)
             {
-              if (devItem.Checked || (!bCheckFont && (eCheckChange == TeldaDor.Common.CheckChange.On)))
+              if (devItem.Checked || (!bCheckFont && (eCheckChange == MainForm.CheckChange.On)))
               {
                 bEnableFlg = true;
                 break;
@@ -1320,7 +1321,7 @@ namespace TeldaDor.PluginGui
 
         // Off disables the button even if other checked items remain. It is passed whenever the
         // last checked item on either list is being cleared.
-        if (eCheckChange == CheckChange.Off)
+        if (eCheckChange == MainForm.CheckChange.Off)
         {
           this.DeleteFontFormCollectButtobutton.Enabled = false;
         }

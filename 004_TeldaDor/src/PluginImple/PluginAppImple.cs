@@ -2,6 +2,7 @@ using System;
 using System.Collections.Generic;
 using DRADEVIO.bt.psda.Core.PluginAppInterface;
 using DRADEVIO.bt.psda.Core.PluginAppInterface.pluginInterface;
+using pluginInterface = DRADEVIO.bt.psda.Core.PluginAppInterface.pluginInterface;
 using System.Windows.Forms;
 using DRADEVIO.bt.psda.Core.DataContainer.BeanDefine;
 using System.Collections.Specialized;
