@@ -53,6 +53,14 @@ namespace TeldaDor.Tests
             return device;
         }
 
+        /// <summary>A PCL soft font file that sets ID 123.</summary>
+        private static string FontFile(string name)
+        {
+            string file = Path.Combine(Path.GetTempPath(), name);
+            File.WriteAllBytes(file, System.Text.Encoding.GetEncoding(28591).GetBytes("\x1B*c123D\x1B)s64W" + new string('\0', 64)));
+            return file;
+        }
+
         /// <summary>CPluginFactory.GetActionOperator: ConfirmSelectedDevice, then GetAction.</summary>
         private static List<IAction> Launch(IPlugin plugin, string actionId, List<Bean> devices, params string[] selected)
         {
@@ -104,6 +112,40 @@ namespace TeldaDor.Tests
                 var list = Ui.Find<ListView>(screen, "FontFormListView");
                 Assert.Equal(new[] { "Courier", "Line Printer", "Helvetica" }, list.Items.Cast<ListViewItem>().Select(i => i.SubItems[3].Text));
 
+                // add a font with the standalone program's add dialog, read the list again, delete it with the delete dialog
+                string file = FontFile("telda_screen.sfp");
+                var access = new List<string>();
+                screen.OnDeviceAccess += (s, e) => access.Add(e.IsEnd ? "end" : "start");
+                msgs = Ui.WithModals(() => Ui.Click(screen, "AddFontFormButton"), f =>
+                {
+                    if (f is AddFontForm)
+                        f.BeginInvoke((MethodInvoker)(() => { Ui.Click(f, "AddFontFormListButton"); Ui.Click(f, "AddFontFormButton"); }));
+                    else if (f is FontSettingForm)
+                    {
+                        Ui.Find<ComboBox>(f, "FontKindComboBox").SelectedIndex = 0;
+                        Ui.Find<TextBox>(f, "FontFileTextBox").Text = file;
+                        Ui.Click(f, "FontSettingOKButton");
+                    }
+                    else Confirm(f);
+                });
+                Assert.Empty(msgs);
+                Assert.Contains(endpoint.Fonts, f => f.Name == "telda_screen.sfp");
+                Ui.WithModals(() => Ui.Click(screen, "RefreshFontFormListButton"), Confirm);
+                Assert.Equal(4, list.Items.Count);
+                msgs = Ui.WithModals(() => Ui.Click(screen, "DeleteFontFormButton"), f =>
+                {
+                    if (f is DeleteFontForm)
+                        f.BeginInvoke((MethodInvoker)(() =>
+                        {
+                            Ui.Find<ListView>(f, "DeleteFontListView").Items.Cast<ListViewItem>().Single(i => i.SubItems.Cast<ListViewItem.ListViewSubItem>().Any(x => x.Text == "telda_screen.sfp")).Checked = true;
+                            Ui.Click(f, "DeleteFontButton");
+                        }));
+                    else Confirm(f);
+                });
+                Assert.Empty(msgs);
+                Assert.DoesNotContain(endpoint.Fonts, f => f.Name == "telda_screen.sfp");
+                Assert.Equal(new[] { "start", "end", "start", "end", "start", "end" }, access);
+
                 var bulk = (BulkAddAction)Assert.Single(Launch(plugin, "FontBulkAdd", devices, "k1"));
                 Assert.False(bulk.CanOperate);
                 msgs = Ui.WithModals(() => Assert.False(bulk.Execute(null)));
@@ -126,7 +168,7 @@ namespace TeldaDor.Tests
 
         private static void Confirm(Form f)
         {
-            if (f is SSLGUI.FSSLNone || f is ConfirmAddFontForm2 || f is ConfirmDeleteFontForm2)
+            if (f is SSLGUI.FSSLNone || f is ConfirmAddFontForm || f is ConfirmDeleteFontForm || f is ConfirmAddFontForm2 || f is ConfirmDeleteFontForm2)
                 f.DialogResult = DialogResult.OK;
             else if (f is GetDeviceInfoForm)
             {
@@ -146,8 +188,7 @@ namespace TeldaDor.Tests
         [Fact]
         public void BulkAddSendsTheListToTheTickedDevicesAndBulkDeleteRemovesItWithTheHostToldOfLocksAndAccesses()
         {
-            string file = Path.Combine(Path.GetTempPath(), "telda_bulk.sfp");
-            File.WriteAllBytes(file, System.Text.Encoding.GetEncoding(28591).GetBytes("\x1B*c123D\x1B)s64W" + new string('\0', 64)));
+            string file = FontFile("telda_bulk.sfp");
             using (var endpoint = new DeviceStandIn.OpenApiEndpoint())
             using (var host = new HostWindow())
             using (new RegistryBackup())
