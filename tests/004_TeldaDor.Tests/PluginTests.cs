@@ -101,6 +101,12 @@ namespace TeldaDor.Tests
                 endpoint.Start(0);
                 var plugin = CreatePlugin();
                 var devices = new List<Bean> { Device("k1", "127.0.0.1", endpoint.Port), Device("k2", "127.0.0.1", endpoint.Port) };
+                // k1's OpenAPI login is not saved: the default one the standalone program saved is used
+                devices[0].GetValueAsBean("OpenAPI").SetValue("IsOpenApiPasswordSaved", false);
+                var standalone = new FdInfo();
+                standalone.DefaultInfo = new FdDefaultInfo { DefaultOnOff = true, OpenApiLoginName = "user", OpenApiPassword = "password", SaveOpenApiPwd = true };
+                standalone.DefaultInfoToBinData();
+                standalone.BinData.SetFdDataToBinRegistryKey();
                 var screen = (AddDeleteMainForm)Assert.Single(Launch(plugin, "FontAddDelete", devices, "k1"));
                 var ends = new List<bool>();
                 screen.OnExitAction += (s, e) => ends.Add(e.IsEnd);

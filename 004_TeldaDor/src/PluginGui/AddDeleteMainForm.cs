@@ -11,8 +11,8 @@ namespace TeldaDor.PluginGui
 {
 	/// <summary>
 	/// フォント追加・削除画面 (FontAddDelete): the font/form list of one device of the device manager,
-	/// with the standalone program's add and delete dialogs (AddFontForm, DeleteFontForm, which work
-	/// on MainForm.fdInfo). It is the action itself: Execute logs in and reads the device's list,
+	/// with the standalone program's add and delete dialogs (AddFontForm, DeleteFontForm), each screen
+	/// on its own FdInfo. It is the action itself: Execute logs in and reads the device's list,
 	/// the dialogs' device accesses go out as OnDeviceAccess, and closing it ends the action
 	/// (OnClosePluginEvent to the plug-in, OnExitAction to the host).
 	/// </summary>
@@ -34,8 +34,6 @@ namespace TeldaDor.PluginGui
 
 		public AddDeleteMainForm()
 		{
-			// the add/delete dialogs and the SDK form read the standalone program's device data
-			fdInfo = MainForm.fdInfo;
 			ComponentResourceManager mr = new ComponentResourceManager(typeof(MainForm));
 			FontFormListView = new ListView();
 			FontFormListView.Name = "FontFormListView";
