@@ -13,11 +13,12 @@ for dll in tests/*/bin/Debug/net48/*.Tests.dll; do
   [ -f "$dll" ] || continue
   name=$(basename "$dll" .dll)
   timeout 1200 xvfb-run -a -s "-screen 0 1280x1024x24" mono "$runner" "$dll" -noshadow -parallel none -xml "TestResults/$name.xml" || status=1
+  [ -f "TestResults/$name.xml" ] || { echo "$name: no results (the runner ended early)"; lost=$((${lost:-0} + 1)); }
 done
-python3 - <<'PY' || status=1
-import glob, sys
+LOST=${lost:-0} python3 - <<'PY' || status=1
+import glob, os, sys
 import xml.etree.ElementTree as ET
-p = f = 0
+p, f = 0, int(os.environ["LOST"])
 for x in glob.glob('TestResults/*.xml'):
     for a in ET.parse(x).getroot().iter('assembly'):
         p += int(a.get('passed', 0)); f += int(a.get('failed', 0)) + int(a.get('errors', 0))

@@ -52,7 +52,7 @@ namespace TeldaDor
 				ConfirmDeviceListView.Columns.Add(FdResource.GetString("TeldaDor_String_CDRegDevLVHeader3"), 120);
 				foreach (FdDevInfo d in devInfoList)
 				{
-					if ((d.Attribute & (uint)FdDevInfo.eAttribute.laSendJob) != 0)
+					if ((d.Attribute & MainForm.FDDBG_SDK_SENDJOB_DUMMY) != 0)
 						ConfirmDeviceListView.Items.Add(d.RegDevName).SubItems.Add(d.DnsName ?? d.IpAddress);
 				}
 			}
