@@ -21,8 +21,7 @@ namespace TeldaDor
 			laNew = 1,			// 登録済み(今回登録)
 			laManualAdd = 2,	// 使用中の機器: not deletable
 			laExist = 8,		// 登録済み(既存)
-			laDelete = 16,		// 削除対象
-			laSendJob = 256
+			laDelete = 16		// 削除対象
 		}
 
 		public uint Attribute;
