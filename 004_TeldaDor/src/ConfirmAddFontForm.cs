@@ -47,12 +47,17 @@ namespace TeldaDor
 				}
 				ConfirmDeviceLabel.Visible = ConfirmDeviceListView.Visible = devInfoList != null;
 				if (devInfoList == null)
+				{
+					// no device list: the buttons take its place
+					ConfirmFontOKButton.Top = ConfirmFontCancelButton.Top = ConfirmDeviceLabel.Top;
+					ClientSize = new System.Drawing.Size(ClientSize.Width, ConfirmDeviceLabel.Top + ConfirmFontOKButton.Height + 12);
 					return;
+				}
 				ConfirmDeviceListView.Columns.Add(FdResource.GetString("TeldaDor_String_CDRegDevLVHeader1"), 220);
 				ConfirmDeviceListView.Columns.Add(FdResource.GetString("TeldaDor_String_CDRegDevLVHeader3"), 120);
 				foreach (FdDevInfo d in devInfoList)
 				{
-					if ((d.Attribute & (uint)FdDevInfo.eAttribute.laSendJob) != 0)
+					if ((d.Attribute & MainForm.FDDBG_SDK_SENDJOB_DUMMY) != 0)
 						ConfirmDeviceListView.Items.Add(d.RegDevName).SubItems.Add(d.DnsName ?? d.IpAddress);
 				}
 			}

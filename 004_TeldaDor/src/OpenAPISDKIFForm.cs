@@ -1,11 +1,14 @@
 using System;
 using System.Collections;
+using System.Collections.Generic;
 using System.Diagnostics;
 using System.IO;
 using System.Threading;
 using System.Windows.Forms;
 using DRADEVIO.OpenApiSDKv3.Outer;
 using DRADEVIO.OpenApiSDKv3.Struct;
+using DRADEVIO.bt.psda.Core.Library.DeviceDiscoveryLib.DataModel;
+using DRADEVIO.bt.psda.Core.Library.DeviceDiscoveryLib.SNMP;
 
 namespace TeldaDor
 {
@@ -282,7 +285,53 @@ namespace TeldaDor
 		/// </summary>
 		private DialogResult Search()
 		{
-			return DialogResult.Cancel;
+			List<CSnmpSearchSetting> settings = new List<CSnmpSearchSetting>();
+			foreach (FdDevSrchInfo r in fdInfo.DevSrchInfoList)
+			{
+				CSnmpSearchSetting s = new CSnmpSearchSetting();
+				s.SearchMode = CSnmpSettingManager.SearchModeEnum.Ipv4Broadcast;
+				s.IpAddress = r.IPAddress;
+				s.SubnetMask = r.SubnetMask;
+				s.Port = r.SnmpPortNum;
+				s.IsSnmpV3 = !string.IsNullOrEmpty(r.Snmpv3UserName);
+				s.CommunityName = r.Snmpv1ComName;
+				s.DiscoveryUserName = r.Snmpv3UserName;
+				s.ContextName = r.Snmpv3ContextName;
+				settings.Add(s);
+			}
+			fdInfo.SrchDevInfoList.Clear();
+			ManualResetEvent done = new ManualResetEvent(false);
+			CDeviceDiscover discover = new CDeviceDiscover(settings);
+			discover.OnDeviceDiscover += delegate(object sender, DeviceDiscoverEventArgs e)
+			{
+				if (e.DiscoverEnd)
+				{
+					done.Set();
+					return;
+				}
+				CSnmpDevice d = e.DiscoveredDevice;
+				FdDevInfo dev = new FdDevInfo();
+				dev.IpAddress = string.IsNullOrEmpty(d.IpV4Address) ? d.SearchedAddress : d.IpV4Address;
+				dev.MacAddress = d.MacAddress;
+				dev.SysName = d.SysName;
+				dev.ModelName = d.SysDescription;
+				Uri uri;
+				if (Uri.TryCreate(d.OpenApiUri, UriKind.Absolute, out uri))
+					dev.OpenApiPortNum = uri.Port;
+				lock (fdInfo.SrchDevInfoList)
+					fdInfo.SrchDevInfoList.Add(dev);
+			};
+			discover.Execute();
+			while (!done.WaitOne(200))
+			{
+				if (bCancel)
+				{
+					discover.CancelSearch();
+					done.WaitOne(5000);
+					return DialogResult.Cancel;
+				}
+			}
+			return DialogResult.OK;
 		}
 	}
 }
