@@ -37,8 +37,8 @@ namespace TeldaDor
 			candidates = devices;
 			InitializeComponent();
 			FdComFunc.InitFormStyle(this);
-			SearchDeviceListView.Columns.Add(FdResource.GetString("TeldaDor_String_CDSearchLVHeader1"), 180);
-			SearchDeviceListView.Columns.Add(FdResource.GetString("TeldaDor_String_CDSearchLVHeader2"), 120);
+			SearchDeviceListView.Columns.Add(FdResource.GetString("TeldaDor_String_CDSearchLVHeader2"), 180);
+			SearchDeviceListView.Columns.Add(FdResource.GetString("TeldaDor_String_CDSearchLVHeader1"), 120);
 			SearchDeviceListView.Columns.Add("MAC", 120);
 			SearchDeviceListView.Columns.Add("sysName", 100);
 			SearchDeviceButton.Visible = devices == null;
