@@ -30,7 +30,9 @@ namespace TeldaDor
 		public static string GetDisplayLang()
 		{
 			string lang = GetValue(TeldaDor.Common.FntDLConst.LANGUAGE_STRING) as string;
-			return string.IsNullOrEmpty(lang) ? System.Globalization.CultureInfo.CurrentUICulture.TwoLetterISOLanguageName : lang;
+			// The invariant culture (no LANG set) names no language ("iv"): English then.
+			System.Globalization.CultureInfo ui = System.Globalization.CultureInfo.CurrentUICulture;
+			return string.IsNullOrEmpty(lang) ? (ui.Name.Length == 0 ? "en" : ui.TwoLetterISOLanguageName) : lang;
 		}
 
 		/// <summary>
