@@ -462,6 +462,8 @@ Public Class SettingDialog
 
         CCommonUI.InitLabel(New Control() {Me.lblSysname, Me.lblSyslocation, Me.lblIpSettingMethod, Me.lblIpAddress_After, Me.lblSubnetmask, Me.lblDefaultGateway}, New Control() {})
 
+        'デバイスの現在の設定を読む
+        getCurrentSysName()
         '表示欄への反映
         updateToGui()
         '使用可能な項目の設定
@@ -515,6 +517,11 @@ Public Class SettingDialog
                                         m_DeviceManagementInfo.GetValueAsString("IPv4"), _
                                         communityName, _
                                         m_DeviceManagementInfo.GetValueAsString("sysObjectID"))
+        ' The read uses the device's SNMP port, as the writes do.
+        Dim snmpBean As BeanDefine.Bean = m_DeviceManagementInfo.GetValueAsBean("SNMP")
+        If snmpBean IsNot Nothing AndAlso snmpBean.GetValueAsInteger("SnmpUdpPort") > 0 AndAlso snmpBean.GetValueAsInteger("SnmpUdpPort") < 65535 Then
+            snmpGet.Port = snmpBean.GetValueAsInteger("SnmpUdpPort")
+        End If
 
         Try
             If (snmpGet.Execute()) Then
