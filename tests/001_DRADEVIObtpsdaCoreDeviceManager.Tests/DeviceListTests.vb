@@ -203,4 +203,41 @@ Public Class DeviceListTests
         Assert.Equal("Printer B", saved.GetValueAsString("RegistrationName"))
     End Sub
 
+    <Fact>
+    Public Sub EditScreenHostsThePluginsRegistrationPanel()
+        Dim folder = IO.Path.Combine(AppUtility.CMyApp.GetPluginsFolder(), "panelplugin")
+        IO.Directory.CreateDirectory(folder)
+        IO.File.WriteAllText(IO.Path.Combine(folder, AppUtility.CMyApp.MANIFEST_FILE),
+            "<plugin id='panel' name='Panel plug-in' version='1.0' assembly='../../001_DRADEVIObtpsdaCoreDeviceManager.Tests.dll' class='DeviceManager.Tests.PanelPlugin'/>")
+        Try
+            Dim app = FreshStart()
+            RegisteredDevice(app, "127.0.0.1", 161)
+            Dim titles As String() = Nothing
+            Using list As New DeviceList
+                list.Show()
+                TestApp.OnDialog(Of DeviceList.EditDialog)(Sub(d)
+                                                               titles = d.Tabs.TabPages.Cast(Of TabPage).Select(Function(t) t.Text).ToArray()
+                                                               CType(d.Pages(4), FEditInfoPanel4).txtTcpSocketSslPort.Text = "9443"
+                                                               d.btnOK.PerformClick()
+                                                           End Sub)
+                list.btnEdit.PerformClick()
+            End Using
+            Assert.Equal(New String() {"Basic", "OpenAPI", "TCP", "SNMP", "Panel plug-in"}, titles)
+            Assert.Equal("9443", Assert.Single(TestApp.Restart().DeviceList).GetValueAsString("TcpSocketSslPort"))
+        Finally
+            TestPlugin.Uninstall()
+        End Try
+    End Sub
+
+End Class
+
+''' <summary>登録パネルを返すプラグイン (ほかはテスト用プラグインのまま)</summary>
+Public Class PanelPlugin
+    Inherits TestPlugin
+    Implements DRADEVIO.bt.psda.Core.PluginAppInterface.pluginInterface.IPlugin
+
+    Private Function GetRegistDevicePanel(ByVal categoryName As String) As DRADEVIO.bt.psda.Core.PluginAppInterface.pluginInterface.IDeviceRegistPanel Implements DRADEVIO.bt.psda.Core.PluginAppInterface.pluginInterface.IPlugin.GetRegistDevicePanel
+        Return New FEditInfoPanel4
+    End Function
+
 End Class
