@@ -5,7 +5,7 @@ Imports DRADEVIO.bt.psda.Core.DeviceManager.UI.DeviceRegist
 
 Public Class ImportExportTests
 
-    Private Shared Function newDevice(ByVal app As CMyApp, ByVal name As String, ByVal host As String) As Bean
+    Friend Shared Function newDevice(ByVal app As CMyApp, ByVal name As String, ByVal host As String) As Bean
         Dim device = app.GetNewDevice()
         device.SetValue("RegistrationName", name)
         device.SetValue("HostAddress", host)

@@ -61,7 +61,7 @@ Partial Public Class ImportDeviceWizard
     ''' <summary>
     ''' Importした機器一覧取得用プロパティ
     ''' </summary>
-    Property ImportedDeviceList() As List(Of Bean)
+    Property ImportedDeviceList() As List(Of Bean) Implements IWizard.ImportedDeviceList
         Get
             Return m_ImportedDeviceList
         End Get

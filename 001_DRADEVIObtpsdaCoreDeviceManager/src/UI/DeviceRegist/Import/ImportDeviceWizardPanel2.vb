@@ -1,3 +1,4 @@
+Imports DRADEVIO.bt.psda.Core.DeviceManager.UI.DeviceRegist.ImportFromPlugin
 Namespace UI.DeviceRegist.Import
 Public Class ImportDeviceWizardPanel2
     Implements IWizardPanel
@@ -183,7 +184,7 @@ Public Class ImportDeviceWizardPanel2
 
     Private Sub OnlineCheckBackgroundWorker_DoWork(sender As Object, e As System.ComponentModel.DoWorkEventArgs) Handles OnlineCheckBackgroundWorker.DoWork
         Dim snmp As New DRADEVIO.bt.psa.v3.Library.Sdk2Snmp.CGetMibValueForImport
-        Dim dev As DRADEVIO.bt.psa.v3.Library.Sdk2Snmp.Setting.CSNMPDevice = Nothing
+        Dim dev As DRADEVIO.bt.psda.Core.Library.SnmpLib.CSNMPDevice = Nothing
         Try
             Dim list As List(Of DataContainer.BeanDefine.Bean) = CType(e.Argument, List(Of DataContainer.BeanDefine.Bean))
             ' The search settings come from the settings file loaded in the Load handler and are

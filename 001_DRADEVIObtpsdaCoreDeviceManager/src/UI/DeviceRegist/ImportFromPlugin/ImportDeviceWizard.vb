@@ -60,7 +60,7 @@ Public Class ImportDeviceWizard
         End Set
     End Property
 
-    Public Property ImportedDeviceList() As List(Of Bean)
+    Public Property ImportedDeviceList() As List(Of Bean) Implements IWizard.ImportedDeviceList
         Get
             Return Me.m_ImportedDeviceList
         End Get

@@ -188,7 +188,7 @@ Public Class ImportDeviceWizardPanel2
     Private Sub OnlineCheckBackgroundWorker_DoWork(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles OnlineCheckBackgroundWorker.DoWork
 
         Dim GetOnlineStatusTool As New DRADEVIO.bt.psa.v3.Library.Sdk2Snmp.CGetMibValueForImport
-        Dim newSNMP As DRADEVIO.bt.psa.v3.Library.Sdk2Snmp.Setting.CSNMPDevice = Nothing
+        Dim newSNMP As DRADEVIO.bt.psda.Core.Library.SnmpLib.CSNMPDevice = Nothing
 
         Try
             GetOnlineStatusTool.SnmpSettingList = DataConvert.CSnmpDeviceConverter.DiscoverSettingListToSdkSettingList(m_SnmpSettingManager.SettingList)
