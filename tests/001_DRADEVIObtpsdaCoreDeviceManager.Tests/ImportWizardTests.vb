@@ -42,8 +42,10 @@ Public Class ImportWizardTests
             saver.SaveAsWithCrypto(file, "s3cret")
 
             Dim statuses As New List(Of String)
+            Dim failure As Exception = Nothing
             TestApp.OnDialog(Of Import.ImportDeviceWizard)(
                 Sub(wizard)
+                  Try
                     Dim page1 = CType(wizard.WizardPanel.Controls(0), Import.ImportDeviceWizardPanel1)
                     page1.txtFilename.Text = file
                     ' パスワード違いは読めない
@@ -70,15 +72,23 @@ Public Class ImportWizardTests
                         statuses.Add(CStr(row.Cells(0).Value))
                     Next
                     wizard.btnNext.PerformClick()
+                  Catch ex As Exception
+                    ' 失敗したらウィザードを閉じてから報告する
+                    failure = ex
+                    wizard.btnCancel.Enabled = True
+                    wizard.DialogResult = DialogResult.Cancel
+                  End Try
                 End Sub)
-            Assert.True(New Import.CImportWizard().Execute(Nothing))
+            Dim imported = New Import.CImportWizard().Execute(Nothing)
+            If failure IsNot Nothing Then Throw failure
+            Assert.True(imported)
             Assert.Equal({"Online", "Offline"}, statuses)
 
-            Dim imported = TestApp.Restart().DeviceList
-            Assert.Equal(1, imported.Count)
-            Assert.Equal("Stand-in", imported(0).GetValueAsString("RegistrationName"))
-            Assert.NotEqual(online.GetValueAsString("Key"), imported(0).GetValueAsString("Key"))
-            Assert.Equal("1.0;3.0", imported(0).GetValueAsBean("OpenAPI").GetValueAsString("OpenApiVersionList"))
+            Dim saved = TestApp.Restart().DeviceList
+            Assert.Equal(1, saved.Count)
+            Assert.Equal("Stand-in", saved(0).GetValueAsString("RegistrationName"))
+            Assert.NotEqual(online.GetValueAsString("Key"), saved(0).GetValueAsString("Key"))
+            Assert.Equal("1.0;3.0", saved(0).GetValueAsBean("OpenAPI").GetValueAsString("OpenApiVersionList"))
         End Using
     End Sub
 

@@ -6,7 +6,7 @@ Namespace UI.DeviceRegist.Import
 
 ''' <summary>
 ''' インポートウィザード 1 ページ目: エクスポートしたファイル (*.psa) をそのパスワードで読み込み、取り込む機器を選ぶ。
-''' 登録済みの機器と同じもの (Utility.CDeviceUtility.IsDuplicate) は始めは選ばない。選んだ機器があるときだけ進める。
+''' 登録済みの機器と同じもの (CUtility.IsDuplicate) は始めは選ばない。選んだ機器があるときだけ進める。
 ''' </summary>
 Public Class ImportDeviceWizardPanel1
     Implements IWizardPanel
@@ -67,24 +67,10 @@ Public Class ImportDeviceWizardPanel1
     ''' <summary>取得: 選んだ機器の写し。設定: 選ぶ機器の一覧として表示する。</summary>
     Public Property ImportedDeviceList() As List(Of Bean) Implements IWizardPanel.ImportedDeviceList
         Get
-            Dim list As New List(Of Bean)
-            For Each row As CRowStatus In m_RowList
-                If row.IsSelected Then
-                    list.Add(row.Device.Copy())
-                End If
-            Next
-            Return list
+            Return CUtility.GetSelectedDeviceList(m_RowList)
         End Get
         Set(ByVal value As List(Of Bean))
-            Dim registered As List(Of Bean) = CType(Me.ParentForm, ImportDeviceWizard).RegistedDeviceList
-            m_RowList.Clear()
-            lstDevice.Items.Clear()
-            For Each device As Bean In value
-                Dim isRegistered As Boolean = Utility.CDeviceUtility.IsDuplicate(device, registered)
-                m_RowList.Add(New CRowStatus(Not isRegistered, isRegistered, device))
-                lstDevice.Items.Add(String.Format("{0} ({1})", device.GetValueAsString("RegistrationName"), device.GetValueAsString("HostAddress")), Not isRegistered)
-            Next
-            lstDevice.Invalidate()
+            CUtility.ShowDeviceList(lstDevice, m_RowList, value, CType(Me.ParentForm, ImportDeviceWizard).RegistedDeviceList)
             updateButtonEnable()
         End Set
     End Property

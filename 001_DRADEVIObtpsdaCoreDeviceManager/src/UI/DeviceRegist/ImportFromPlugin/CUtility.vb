@@ -78,5 +78,31 @@ Namespace UI.DeviceRegist.ImportFromPlugin
 
         End Function
 
+        ''' <summary>
+        ''' 取り込む機器を選ぶ一覧 (インポートの 1 ページ目) を devices で作り直す。
+        ''' 登録済みの機器と同じもの (IsDuplicate) は IsRegistered にして、始めは選ばない。
+        ''' </summary>
+        Public Shared Sub ShowDeviceList(ByVal list As CheckedListBox, ByVal rows As List(Of CRowStatus), ByVal devices As List(Of Bean), ByVal registered As List(Of Bean))
+            rows.Clear()
+            list.Items.Clear()
+            For Each device As Bean In devices
+                Dim isRegistered As Boolean = IsDuplicate(device, registered)
+                rows.Add(New CRowStatus(Not isRegistered, isRegistered, device))
+                list.Items.Add(String.Format("{0} ({1})", device.GetValueAsString("RegistrationName"), device.GetValueAsString("HostAddress")), Not isRegistered)
+            Next
+            list.Invalidate()
+        End Sub
+
+        ''' <summary>選んだ行の機器の写し</summary>
+        Public Shared Function GetSelectedDeviceList(ByVal rows As List(Of CRowStatus)) As List(Of Bean)
+            Dim result As New List(Of Bean)
+            For Each row As CRowStatus In rows
+                If row.IsSelected Then
+                    result.Add(row.Device.Copy())
+                End If
+            Next
+            Return result
+        End Function
+
     End Class
 End Namespace
