@@ -11,12 +11,6 @@ Public Class DeviceListTests
 
     Private Const OID_MAC As String = "1.3.6.1.2.1.2.2.1.6.1"
 
-    ''' <summary>保存先を空にして始め、既定のグループを作っておく (利用者がグループ一覧で作るもの)</summary>
-    Friend Shared Function FreshStart() As AppUtility.CMyApp
-        Dim app = TestApp.FreshStart()
-        app.RegistGroupList.Add(New AppOption.RegistGroup.CRegistGroup With {.GroupName = "Default", .IsDefault = True})
-        Return app
-    End Function
 
     ''' <summary>UDP 161 で (自分だけの 127.0.x.y に) 待つ: 「システム情報取得」はいつも 161 番に送る</summary>
     Friend Shared Function StartAgentOn161(ByRef host As String) As SnmpAgent
@@ -79,7 +73,7 @@ Public Class DeviceListTests
 
     <Fact>
     Public Sub RegisterByHostAddressReadsTheDeviceAndKeepsTheEntries()
-        Dim app = FreshStart()
+        Dim app = TestApp.FreshStart()
         Dim host As String = Nothing
         Using agent = StartAgentOn161(host), list As New DeviceList
             list.Show()
@@ -128,7 +122,7 @@ Public Class DeviceListTests
 
     <Fact>
     Public Sub EditOpenApiTcpAndSnmpValuesThenDelete()
-        Dim app = FreshStart()
+        Dim app = TestApp.FreshStart()
         RegisteredDevice(app, "127.0.0.1", 161)
         Using list As New DeviceList
             list.Show()
@@ -160,7 +154,7 @@ Public Class DeviceListTests
     ''' </summary>
     <Fact>
     Public Sub ChangeHostAddressNeedsTheSameMacAndKeepsLaterPageEdits()
-        Dim app = FreshStart()
+        Dim app = TestApp.FreshStart()
         Using agent As New SnmpAgent(), silent As New SnmpAgent() With {.ReadCommunity = "other"}
             agent.Start(IPAddress.Loopback, 0)
             silent.Start(IPAddress.Parse("127.0.0.3"), agent.Port)
@@ -210,7 +204,7 @@ Public Class DeviceListTests
         IO.File.WriteAllText(IO.Path.Combine(folder, AppUtility.CMyApp.MANIFEST_FILE),
             "<plugin id='panel' name='Panel plug-in' version='1.0' assembly='../../001_DRADEVIObtpsdaCoreDeviceManager.Tests.dll' class='DeviceManager.Tests.PanelPlugin'/>")
         Try
-            Dim app = FreshStart()
+            Dim app = TestApp.FreshStart()
             RegisteredDevice(app, "127.0.0.1", 161)
             Dim titles As String() = Nothing
             Using list As New DeviceList

@@ -43,7 +43,7 @@ Public Class NetworkSetupTests
 
     <Fact>
     Public Sub PickADeviceAndSetNameAddressAndDhcp()
-        Dim app = DeviceListTests.FreshStart()
+        Dim app = TestApp.FreshStart()
         Using agent As New SnmpAgent()
             agent.Start(IPAddress.Loopback, 0)
             Dim device = DeviceListTests.RegisteredDevice(app, "127.0.0.1", agent.Port)

@@ -26,23 +26,25 @@ Public Class RegistGroupListFormTests
                                             End Sub)
             form.btnEdit.PerformClick()
             form.btnSetDefault.PerformClick()
-            Assert.Equal("Office B2 (*)", form.GroupList.Rows(1).Cells(1).Value)
+            Assert.Equal("Office B2 (*)", form.GroupList.Rows(2).Cells(1).Value)
 
             ' 既定のグループは削除できない
             Assert.False(form.btnDelete.Enabled)
             appendGroup(form, "Office C")
             TestApp.AnswerMessageBox(DialogResult.Yes)
             form.btnDelete.PerformClick()
-            Assert.Equal(2, form.GroupList.Rows.Count)
+            Assert.Equal(3, form.GroupList.Rows.Count)
             form.btnOK.PerformClick()
         End Using
 
+        ' 最初の起動で既定グループが1つある
         Dim groups = TestApp.Restart().RegistGroupList
-        Assert.Equal(2, groups.Count)
-        Assert.Equal("Office A", groups(0).GroupName)
+        Assert.Equal(3, groups.Count)
         Assert.False(groups(0).IsDefault)
-        Assert.Equal("Office B2", groups(1).GroupName)
-        Assert.True(groups(1).IsDefault)
+        Assert.Equal("Office A", groups(1).GroupName)
+        Assert.False(groups(1).IsDefault)
+        Assert.Equal("Office B2", groups(2).GroupName)
+        Assert.True(groups(2).IsDefault)
     End Sub
 
 End Class

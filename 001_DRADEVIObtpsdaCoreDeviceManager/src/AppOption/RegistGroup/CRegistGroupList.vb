@@ -14,11 +14,13 @@ Public Class CRegistGroupList
 
     Private m_FileName As String
 
-    ''' <summary>フォルダのグループ一覧を読む (無ければ空)</summary>
+    ''' <summary>フォルダのグループ一覧を読む (無ければ既定グループ1つ: 既定グループは削除できないので常にある)</summary>
     Public Shared Function Load(ByVal folder As String) As CRegistGroupList
         Dim ret As New CRegistGroupList
         ret.m_FileName = Path.Combine(folder, FILE_NAME)
-        If File.Exists(ret.m_FileName) Then
+        If Not File.Exists(ret.m_FileName) Then
+            ret.Add(New CRegistGroup With {.GroupName = "Default", .IsDefault = True})
+        Else
             For Each e As XElement In XElement.Load(ret.m_FileName).Elements("Group")
                 Dim g As New CRegistGroup
                 g.GroupName = CStr(e.Attribute("name"))
