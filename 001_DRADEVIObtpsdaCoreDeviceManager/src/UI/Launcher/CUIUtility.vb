@@ -46,8 +46,9 @@ Public Class CUIUtility
     ''' </summary>
     Public Shared Sub ApplyResources(ByVal target As Control)
         Dim resources As New ComponentResourceManager(target.GetType())
-        applyTo(resources, target)
+        '画面の大きさを先に決めてから子コントロールを置く (Anchor の距離が正しくなる)
         resources.ApplyResources(target, "$this")
+        applyTo(resources, target)
     End Sub
 
     Private Shared Sub applyTo(ByVal resources As ComponentResourceManager, ByVal parent As Control)
