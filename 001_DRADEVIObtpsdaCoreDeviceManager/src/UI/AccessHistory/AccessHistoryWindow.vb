@@ -57,9 +57,11 @@ Public Class AccessHistoryWindow
         HistoryListView.Items.Add(New ListViewItem(fields))
     End Sub
 
-    Protected Overrides Sub OnFormClosed(ByVal e As FormClosedEventArgs)
-        RemoveHandler HistoryAdded, AddressOf addRow
-        MyBase.OnFormClosed(e)
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        If disposing Then
+            RemoveHandler HistoryAdded, AddressOf addRow
+        End If
+        MyBase.Dispose(disposing)
     End Sub
 
 End Class

@@ -149,9 +149,11 @@ Public Class LauncherView
         End If
     End Sub
 
-    Protected Overrides Sub OnFormClosed(ByVal e As FormClosedEventArgs)
-        AbortOnlineCheck()
-        MyBase.OnFormClosed(e)
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        If disposing Then
+            AbortOnlineCheck()
+        End If
+        MyBase.Dispose(disposing)
     End Sub
 
     ''' <summary>選択したデバイスが対象になるアクションのボタンだけ有効にする</summary>
