@@ -106,4 +106,35 @@ Public Class MainFormTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub FirstStartShowsTheInitialSettingAndOffersRegistration()
+        TestApp.FreshStart()
+        Dim initialShown = False
+        TestApp.OnDialog(Of UI.AppOptionUI.AutoProtect.FInitialSetting)(Sub(d)
+                                                                             initialShown = True
+                                                                             d.CancelButton.PerformClick()
+                                                                         End Sub)
+        ' 登録デバイスが無いので登録を勧めるメッセージが出る
+        Dim offered = False
+        Dim timer As New Timer With {.Interval = 50}
+        AddHandler timer.Tick, Sub()
+                                   Dim box = Application.OpenForms.OfType(Of Form)().FirstOrDefault(Function(f) f.GetType().Name = "MessageBoxForm")
+                                   If box IsNot Nothing AndAlso initialShown Then
+                                       timer.Stop()
+                                       offered = True
+                                       box.DialogResult = DialogResult.OK
+                                   End If
+                               End Sub
+        timer.Start()
+        Using main As New MDIMainForm
+            main.Show()
+            Dim until = DateTime.Now.AddSeconds(10)
+            While Not offered AndAlso DateTime.Now < until
+                Application.DoEvents()
+            End While
+        End Using
+        Assert.True(initialShown)
+        Assert.True(offered)
+    End Sub
+
 End Class
