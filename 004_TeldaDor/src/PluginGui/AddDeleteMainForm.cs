@@ -34,6 +34,8 @@ namespace TeldaDor.PluginGui
 
 		public AddDeleteMainForm()
 		{
+			// the size first: the anchored controls keep their distances to the edges from here
+			ClientSize = new System.Drawing.Size(650, 324);
 			ComponentResourceManager mr = new ComponentResourceManager(typeof(MainForm));
 			FontFormListView = new ListView();
 			FontFormListView.Name = "FontFormListView";
@@ -52,7 +54,6 @@ namespace TeldaDor.PluginGui
 			CloseFormButton.Click += new EventHandler(delegate { Close(); });
 			Controls.Add(FontFormListView);
 			Name = "AddDeleteMainForm";
-			ClientSize = new System.Drawing.Size(650, 324);
 			FormClosed += new FormClosedEventHandler(AddDeleteMainFormClosed);
 		}
 
