@@ -9,11 +9,31 @@ runner=$(ls ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net472/xunit.cons
 mkdir -p TestResults
 rm -f TestResults/*.xml
 status=0
+# Runs one test assembly; Mono can hang at exit after the runner has written its results: give it 30 s, then stop it.
+run_assembly() {
+  setsid timeout 300 xvfb-run -a -s "-screen 0 1280x1024x24" mono "$runner" "$1" -noshadow -parallel none -xml "$2" &
+  local pid=$! waited=0
+  while kill -0 $pid 2>/dev/null && [ $waited -lt 30 ]; do
+    sleep 1
+    [ -f "$2" ] && waited=$((waited + 1))
+  done
+  if kill -0 $pid 2>/dev/null; then
+    echo "$(basename "$1"): the runner did not exit after writing its results; stopped"
+    kill -- -$pid 2>/dev/null; wait $pid
+  else
+    wait $pid
+  fi
+}
 for dll in tests/*/bin/Debug/net48/*.Tests.dll; do
   [ -f "$dll" ] || continue
-  name=$(basename "$dll" .dll)
-  timeout 1200 xvfb-run -a -s "-screen 0 1280x1024x24" mono "$runner" "$dll" -noshadow -parallel none -xml "TestResults/$name.xml" || status=1
-  [ -f "TestResults/$name.xml" ] || { echo "$name: no results (the runner ended early)"; lost=$((${lost:-0} + 1)); }
+  xml="TestResults/$(basename "$dll" .dll).xml"
+  run_assembly "$dll" "$xml"
+  if [ ! -f "$xml" ]; then
+    # the runner died before writing any result (seen: a native crash of Mono at exit): run it once more
+    echo "$(basename "$dll"): no results (the runner ended early); running it again"
+    run_assembly "$dll" "$xml"
+    [ -f "$xml" ] || { echo "$(basename "$dll"): no results again"; lost=$((${lost:-0} + 1)); }
+  fi
 done
 LOST=${lost:-0} python3 - <<'PY' || status=1
 import glob, os, sys

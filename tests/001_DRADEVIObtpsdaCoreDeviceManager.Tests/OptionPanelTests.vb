@@ -78,12 +78,21 @@ Public Class OptionPanelTests
             panel.bnChangePassword.PerformClick()
             Assert.Equal("pw2", app.AutoProtectSetting.Password)
 
-            ' 解除は今のパスワードを FProtect で聞く
+            ' 解除は今のパスワードを FProtect で聞く: 閉じる操作や違うパスワードでは閉じない
+            Dim openAfterClose, openAfterWrong As Boolean
             TestApp.OnDialog(Of FProtect)(Sub(d)
+                                              d.Close()
+                                              openAfterClose = d.Visible
+                                              d.txtPassword.Text = "wrong"
+                                              TestApp.AnswerMessageBox(DialogResult.OK)
+                                              d.AcceptButton.PerformClick()
+                                              openAfterWrong = d.Visible
                                               d.txtPassword.Text = "pw2"
                                               d.AcceptButton.PerformClick()
                                           End Sub)
             panel.chkPasswordLock_Acs.Checked = False
+            Assert.True(openAfterClose)
+            Assert.True(openAfterWrong)
             Assert.False(app.AutoProtectSetting.UseProtect)
             Assert.True(panel.UpdateData(app.AppContext))
         End Using

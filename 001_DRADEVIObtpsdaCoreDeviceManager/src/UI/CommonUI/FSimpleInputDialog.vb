@@ -78,6 +78,7 @@ End Class
 
 ''' <summary>
 ''' パスワードロック: 画面保護のパスワードを入力させる。正しいときだけ OK。
+''' ロック画面 (起動時・無操作時) は結果を見ないので、正しいパスワード以外では閉じない。
 ''' </summary>
 Public Class FProtect
     Inherits FSimpleInputDialog
@@ -86,6 +87,14 @@ Public Class FProtect
 
     Public Sub New()
         AddRow("Password:", txtPassword)
+        btnCancel.Visible = False
+        Me.CancelButton = Nothing
+        Me.ControlBox = False
+    End Sub
+
+    Protected Overrides Sub OnFormClosing(ByVal e As FormClosingEventArgs)
+        If Me.DialogResult <> DialogResult.OK AndAlso e.CloseReason = CloseReason.UserClosing Then e.Cancel = True
+        MyBase.OnFormClosing(e)
     End Sub
 
     Protected Overrides Function ValidateInput() As Boolean
