@@ -11,22 +11,6 @@ Public Class DeviceListTests
 
     Private Const OID_MAC As String = "1.3.6.1.2.1.2.2.1.6.1"
 
-
-    ''' <summary>UDP 161 で (自分だけの 127.0.x.y に) 待つ: 「システム情報取得」はいつも 161 番に送る</summary>
-    Friend Shared Function StartAgentOn161(ByRef host As String) As SnmpAgent
-        Dim rnd As New Random()
-        For attempt As Integer = 1 To 10
-            host = String.Format("127.0.{0}.{1}", rnd.Next(16, 250), rnd.Next(1, 254))
-            Dim agent As New SnmpAgent()
-            Try
-                agent.Start(IPAddress.Parse(host), 161)
-                Return agent
-            Catch ex As Sockets.SocketException
-            End Try
-        Next
-        Throw New InvalidOperationException("no loopback address with UDP 161 free")
-    End Function
-
     ''' <summary>登録済みのデバイス (OpenAPI, TCP, SNMP の必須欄入り)</summary>
     Friend Shared Function RegisteredDevice(ByVal app As AppUtility.CMyApp, ByVal host As String, ByVal snmpPort As Integer) As Bean
         Dim device = app.GetNewDevice()
@@ -75,7 +59,7 @@ Public Class DeviceListTests
     Public Sub RegisterByHostAddressReadsTheDeviceAndKeepsTheEntries()
         Dim app = TestApp.FreshStart()
         Dim host As String = Nothing
-        Using agent = StartAgentOn161(host), list As New DeviceList
+        Using agent = StandIn.StartAgentOn161(host), list As New DeviceList
             list.Show()
             Dim refusedEmptyName As Boolean, model As String = Nothing, sysName As String = Nothing
             Dim status = AddDevice(list, host, Sub(d)

@@ -68,6 +68,13 @@ Public Class FSimpleInputDialog
         Return False
     End Function
 
+    ''' <summary>新しいパスワードとその確認を確かめる (空でなく、二つが同じ)</summary>
+    Protected Function ValidateNewPassword(ByVal password As TextBox, ByVal confirm As TextBox) As Boolean
+        If password.Text.Length = 0 Then Return ShowInputError(My.Resources.COMMON_INPUTERROR_REQUIRED, password)
+        If password.Text <> confirm.Text Then Return ShowInputError(My.Resources.COMMON_INPUTERROR_PASSWORD_NOTSAME, confirm)
+        Return True
+    End Function
+
     Private Sub btnOK_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnOK.Click
         If ValidateInput() Then
             Me.DialogResult = DialogResult.OK

@@ -18,12 +18,7 @@ Public Class FAutoProtectSetting
     End Sub
 
     Protected Overrides Function ValidateInput() As Boolean
-        If txtPassword.Text.Length = 0 Then
-            Return ShowInputError(My.Resources.COMMON_INPUTERROR_REQUIRED, txtPassword)
-        End If
-        If txtPassword.Text <> txtPasswordConfirm.Text Then
-            Return ShowInputError(My.Resources.COMMON_INPUTERROR_PASSWORD_NOTSAME, txtPasswordConfirm)
-        End If
+        If Not ValidateNewPassword(txtPassword, txtPasswordConfirm) Then Return False
         Dim setting As AppOption.AutoProtect.CProtectSetting = MainModule.MyApp.AutoProtectSetting
         setting.Password = txtPassword.Text
         setting.TimeoutMinutes = CInt(numTimeout.Value)
@@ -70,12 +65,7 @@ Public Class FChangePassword
         If txtCurrentPassword.Text <> setting.Password Then
             Return ShowInputError("The password is incorrect.", txtCurrentPassword)
         End If
-        If txtPassword.Text.Length = 0 Then
-            Return ShowInputError(My.Resources.COMMON_INPUTERROR_REQUIRED, txtPassword)
-        End If
-        If txtPassword.Text <> txtPasswordConfirm.Text Then
-            Return ShowInputError(My.Resources.COMMON_INPUTERROR_PASSWORD_NOTSAME, txtPasswordConfirm)
-        End If
+        If Not ValidateNewPassword(txtPassword, txtPasswordConfirm) Then Return False
         setting.Password = txtPassword.Text
         Return True
     End Function

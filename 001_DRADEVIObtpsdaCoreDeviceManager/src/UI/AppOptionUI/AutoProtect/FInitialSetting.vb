@@ -37,12 +37,7 @@ Public Class FInitialSetting
     Protected Overrides Function ValidateInput() As Boolean
         Dim context As DataContainer.BeanDefine.Bean = MainModule.MyApp.AppContext
         If chkUseProtect.Checked Then
-            If txtPassword.Text.Length = 0 Then
-                Return ShowInputError(My.Resources.COMMON_INPUTERROR_REQUIRED, txtPassword)
-            End If
-            If txtPassword.Text <> txtPasswordConfirm.Text Then
-                Return ShowInputError(My.Resources.COMMON_INPUTERROR_PASSWORD_NOTSAME, txtPasswordConfirm)
-            End If
+            If Not ValidateNewPassword(txtPassword, txtPasswordConfirm) Then Return False
             context.SetValue("AutoprotectPassword", txtPassword.Text)
             context.SetValue("AutoprotectTimeout", CInt(numTimeout.Value))
         End If
