@@ -1,3 +1,4 @@
+// The derivation of the administrator password from the data access number is not in the sources: this class hands on the number as it is.
 using System;
 
 namespace TeldaDor

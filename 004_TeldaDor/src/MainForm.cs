@@ -3713,6 +3713,7 @@ chkresult:
 					}
 					if (isExistError) {
 						ErrorJobListForm form = new ErrorJobListForm();
+						form.IsAddOperate = false;
 
 						form.ErrorCollection = errDetailList;
 						

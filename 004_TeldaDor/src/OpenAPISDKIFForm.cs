@@ -212,8 +212,9 @@ namespace TeldaDor
 		}
 
 		/// <summary>
-		/// フォント／フォームの追加・削除: opens its own session (connect when none is open, admin
-		/// login), sends each Adding (Deleting) entry, then logs out. In the one-device mode the
+		/// フォント／フォームの追加・削除: opens its own session (the one-device mode reuses an open
+		/// connection; the collective modes connect to each device; admin login), sends each Adding
+		/// (Deleting) entry, then logs out. In the one-device mode the
 		/// entries become Added (Deleted); the collective lists keep their flags for the next device.
 		/// Each entry that fails is reported through ErrorJobEvent; without a listener a failure
 		/// ends the job with Cancel.
@@ -229,7 +230,7 @@ namespace TeldaDor
 			FdExecFlags doing = bAdd ? FdExecFlags.Adding : FdExecFlags.Deleting;
 			FdExecFlags done = bAdd ? FdExecFlags.Added : FdExecFlags.Deleted;
 
-			bool bConnected = sdk.IsConnected;
+			bool bConnected = !bCollective && sdk.IsConnected;
 			bool bSession = bConnected || OpenSession(sdk, dev);
 			bSession = bSession && sdk.Login(Credential(dev.AdminPassword, fdInfo.DefaultInfo.AdminPassword, dev.SaveAdminPwd)) == OpenApiSDKv3.RESULT_OK;
 			bool bError = false;

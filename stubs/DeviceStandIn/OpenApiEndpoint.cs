@@ -53,13 +53,13 @@ namespace DeviceStandIn
         /// <summary>The fonts/forms the device holds now.</summary>
         public List<Font> Fonts { get { lock (m_fonts) return m_fonts.ToList(); } }
 
-        /// <summary>Listens on 127.0.0.1:port (0 picks a free one) until Stop.</summary>
-        public void Start(int port)
+        /// <summary>Listens on address (127.0.0.1 when null):port (0 picks a free one) until Stop.</summary>
+        public void Start(int port, IPAddress address = null)
         {
-            m_listener = new TcpListener(IPAddress.Loopback, port);
+            m_listener = new TcpListener(address ?? IPAddress.Loopback, port);
             m_listener.Start();
             Port = ((IPEndPoint)m_listener.LocalEndpoint).Port;
-            m_agent?.SetValue(OpenApiUriOid, 's', "http://127.0.0.1:" + Port + "/OpenAPI");
+            m_agent?.SetValue(OpenApiUriOid, 's', "http://" + (address ?? IPAddress.Loopback) + ":" + Port + "/OpenAPI");
             m_thread = new Thread(Serve) { IsBackground = true, Name = "DeviceStandIn OpenAPI" };
             m_thread.Start(m_listener);
         }

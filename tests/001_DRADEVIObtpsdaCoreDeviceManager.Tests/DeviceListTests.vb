@@ -59,7 +59,8 @@ Public Class DeviceListTests
     Public Sub RegisterByHostAddressReadsTheDeviceAndKeepsTheEntries()
         Dim app = TestApp.FreshStart()
         Dim host As String = Nothing
-        Using agent = StandIn.StartAgentOn161(host), list As New DeviceList
+        Using agent = StandIn.StartAgentOn161(host), openApi As New OpenApiEndpoint(agent), list As New DeviceList
+            openApi.Start(0, IPAddress.Parse(host))
             list.Show()
             Dim refusedEmptyName As Boolean, model As String = Nothing, sysName As String = Nothing
             Dim status = AddDevice(list, host, Sub(d)
@@ -71,6 +72,11 @@ Public Class DeviceListTests
                                                    model = d.Panel1.txtModelName_No.Text
                                                    sysName = d.Panel1.txtSysName_No.Text
                                                    FillRequired(d, "Printer A")
+                                                   d.Panel3.txtOpenApiPort.Text = openApi.Port.ToString()
+                                                   d.Panel3.txtOpenApiLoginName.Text = "user"
+                                                   d.Panel3.chkIsOpenApiPasswordSaved.Checked = True
+                                                   d.Panel3.txtOpenApiPassword.Text = "password"
+                                                   d.Panel3.txtOpenApiPassword_Confirm.Text = "password"
                                                    d.Panel1.cmbGroupName.Text = "Floor 2"
                                                    d.Panel1.chkSaveAdminPassword_Acs.Checked = True
                                                    d.Panel1.txtAdminPassword.Text = "pw"
@@ -100,6 +106,8 @@ Public Class DeviceListTests
         Assert.Equal(host, saved.GetValueAsString("HostAddress"))
         Assert.Equal(SnmpAgentSysOID, saved.GetValueAsString("sysObjectID"))
         Assert.Equal("02:00:00:00:00:01", saved.GetValueAsString("MacAddress"))
+        ' 対応する OpenAPI のバージョン (フォントの操作が使う) は機器から読む
+        Assert.Equal("1.0;3.0", saved.GetValueAsBean("OpenAPI").GetValueAsString("OpenApiVersionList"))
     End Sub
 
     Private Shared ReadOnly SnmpAgentSysOID As String = New SnmpAgent().SysObjectId

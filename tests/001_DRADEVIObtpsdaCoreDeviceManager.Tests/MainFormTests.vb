@@ -25,9 +25,10 @@ End Class
 ''' <summary>メイン画面 (MDIMainForm) の起動、ランチャーからの実行、終了の確認</summary>
 Public Class MainFormTests
 
-    ''' <summary>二回目の起動 (初期設定は済み) でデバイス一件、前回の画面位置が保存された状態にする</summary>
+    ''' <summary>二回目の起動: 初回にデバイス一件と画面位置を保存し、起動し直す</summary>
     Private Shared Function prepareSecondStart() As Bean
         Dim app = TestApp.FreshStart()
+        Assert.True(app.IsFirstLaunch)
         Dim device = app.GetNewDevice()
         device.SetValue("RegistrationName", "Printer 1")
         app.DeviceList.Add(device)
@@ -38,7 +39,9 @@ Public Class MainFormTests
         app.AppContext.SetValue("StartupWidth", 700)
         app.AppContext.SetValue("StartupHeight", 500)
         app.SaveAppContext()
-        Return device
+        app = TestApp.Restart()
+        Assert.False(app.IsFirstLaunch)
+        Return Assert.Single(app.DeviceList)
     End Function
 
     <Fact>
@@ -59,6 +62,7 @@ Public Class MainFormTests
                 launcher.DeviceListView.Items(0).Selected = True
                 launcher.ActionToolStrip.Items(0).PerformClick()
                 Dim action = TestAction.Last
+                Assert.Equal(device.GetValueAsString("Key"), TestPlugin.LastSelected(0))
                 Assert.True(action.Initialized)
                 Assert.True(action.Executed)
                 Assert.Equal(1, MyApp.RunningOperationList.Count)
@@ -109,32 +113,20 @@ Public Class MainFormTests
     <Fact>
     Public Sub FirstStartShowsTheInitialSettingAndOffersRegistration()
         TestApp.FreshStart()
-        Dim initialShown = False
+        ' 初期設定を閉じると、登録デバイスが無いので登録を勧めるメッセージが出る
+        Dim offered As List(Of Form) = Nothing
         TestApp.OnDialog(Of UI.AppOptionUI.AutoProtect.FInitialSetting)(Sub(d)
-                                                                             initialShown = True
+                                                                             offered = TestApp.AnswerMessageBox(DialogResult.OK)
                                                                              d.CancelButton.PerformClick()
                                                                          End Sub)
-        ' 登録デバイスが無いので登録を勧めるメッセージが出る
-        Dim offered = False
-        Dim timer As New Timer With {.Interval = 50}
-        AddHandler timer.Tick, Sub()
-                                   Dim box = Application.OpenForms.OfType(Of Form)().FirstOrDefault(Function(f) f.GetType().Name = "MessageBoxForm")
-                                   If box IsNot Nothing AndAlso initialShown Then
-                                       timer.Stop()
-                                       offered = True
-                                       box.DialogResult = DialogResult.OK
-                                   End If
-                               End Sub
-        timer.Start()
         Using main As New MDIMainForm
             main.Show()
             Dim until = DateTime.Now.AddSeconds(10)
-            While Not offered AndAlso DateTime.Now < until
+            While (offered Is Nothing OrElse offered.Count = 0) AndAlso DateTime.Now < until
                 Application.DoEvents()
             End While
         End Using
-        Assert.True(initialShown)
-        Assert.True(offered)
+        Assert.Single(offered)
     End Sub
 
 End Class

@@ -2,7 +2,6 @@ Imports System.IO
 Imports DRADEVIO.bt.psda.Core.DeviceManager.AppUtility
 Imports DRADEVIO.bt.psda.Core.DeviceManager.Utility
 Imports DRADEVIO.bt.psda.Core.DeviceManager.UI.Launcher
-Imports DRADEVIO.bt.psda.Core.DeviceManager.UI.UIEvent
 Imports DRADEVIO.bt.psda.Core.DeviceManager.plugin.loader.proxyclass
 
 ''' <summary>起動処理を画面を出さずに走らせる (MyApplication.OnCreateMainForm を呼ぶ)</summary>
@@ -47,17 +46,8 @@ Public Class MainWindowTests
                 Assert.Equal(1, launcher.ActionToolStrip.Items.Count)
                 Dim button = launcher.ActionToolStrip.Items(0)
                 Assert.Equal("Run(&1)", button.Text)
+                ' デバイスを選ぶまで押せない (選んで実行するのは MainFormTests)
                 Assert.False(button.Enabled)
-
-                Dim launched As CLaunchEvent = Nothing
-                AddHandler launcher.OnLaunchEventHandler, Sub(s, e) launched = e
-                launcher.Show()
-                launcher.DeviceListView.Items(0).Selected = True
-                Application.DoEvents()
-                Assert.True(button.Enabled)
-                button.PerformClick()
-                Assert.Equal("Run", launched.Action.id)
-                Assert.Equal(device.GetValueAsString("Key"), launched.SelectedDeviceList(0))
             End Using
         Finally
             TestPlugin.Uninstall()
@@ -66,43 +56,32 @@ Public Class MainWindowTests
 
     <Fact>
     Public Sub LauncherChecksTheDevicesOverSnmpWhenTheOptionIsOn()
-        Dim reg As New CRegistry("onlinecheck")
-        Dim oldCheck = reg.GetValue("docheck")
-        Dim oldInterval = reg.GetValue("interval")
         Dim closedPort As Integer
         Using closed As New Net.Sockets.UdpClient(New Net.IPEndPoint(Net.IPAddress.Loopback, 0))
             closedPort = CType(closed.Client.LocalEndPoint, Net.IPEndPoint).Port
         End Using
-        Using agent As New DeviceStandIn.SnmpAgent()
+        Using agent As New DeviceStandIn.SnmpAgent(), backup As New OnlineCheckRegistryBackup
             agent.Start(Net.IPAddress.Loopback, 0)
-            Try
-                reg.SetValue("docheck", True)
-                reg.SetValue("interval", 60)
-                Dim app = TestApp.FreshStart()
-                For Each port In {agent.Port, closedPort}
-                    Dim device = app.GetNewDevice()
-                    device.SetValue("HostAddress", "127.0.0.1")
-                    device.GetValueAsBean("SNMP").SetValue("SnmpUdpPort", " " & port)
-                    app.DeviceList.Add(device)
-                Next
-                Using launcher As New LauncherView
-                    launcher.Show()
-                    Dim until = DateTime.Now.AddSeconds(30)
-                    While launcher.DeviceListView.Items(1).SubItems(4).Text = "" AndAlso DateTime.Now < until
-                        Application.DoEvents()
-                        Threading.Thread.Sleep(20)
-                    End While
-                    Assert.Equal("Online", launcher.DeviceListView.Items(0).SubItems(4).Text)
-                    Assert.Equal("Offline", launcher.DeviceListView.Items(1).SubItems(4).Text)
-                End Using
-            Finally
-                If oldCheck Is Nothing Then
-                    Microsoft.Win32.Registry.CurrentUser.DeleteSubKeyTree(CRegistry.ROOT_KEY & "\onlinecheck", False)
-                Else
-                    reg.SetValue("docheck", oldCheck)
-                    reg.SetValue("interval", oldInterval)
-                End If
-            End Try
+            Dim reg As New CRegistry("onlinecheck")
+            reg.SetValue("docheck", True)
+            reg.SetValue("interval", 60)
+            Dim app = TestApp.FreshStart()
+            For Each port In {agent.Port, closedPort}
+                Dim device = app.GetNewDevice()
+                device.SetValue("HostAddress", "127.0.0.1")
+                device.GetValueAsBean("SNMP").SetValue("SnmpUdpPort", " " & port)
+                app.DeviceList.Add(device)
+            Next
+            Using launcher As New LauncherView
+                launcher.Show()
+                Dim until = DateTime.Now.AddSeconds(30)
+                While launcher.DeviceListView.Items(1).SubItems(4).Text = "" AndAlso DateTime.Now < until
+                    Application.DoEvents()
+                    Threading.Thread.Sleep(20)
+                End While
+                Assert.Equal("Online", launcher.DeviceListView.Items(0).SubItems(4).Text)
+                Assert.Equal("Offline", launcher.DeviceListView.Items(1).SubItems(4).Text)
+            End Using
         End Using
     End Sub
 

@@ -13,28 +13,11 @@ Public Class NetworkSetupTests
     Private Const OID_SUBNET As String = "1.3.6.1.4.1.18334.1.1.2.1.5.7.1.1.1.4.1"
     Private Const OID_BOOT_PROTOCOL_ENABLE As String = "1.3.6.1.4.1.18334.1.1.2.1.5.7.1.1.1.7.1"
 
-    ''' <summary>続いて出るメッセージボックスに順に答える</summary>
-    Private Shared Sub AnswerMessageBoxes(ByVal ParamArray results As DialogResult())
-        Dim answered As New List(Of Form)
-        Dim timer As New Timer With {.Interval = 50}
-        AddHandler timer.Tick, Sub()
-                                   For Each f As Form In Application.OpenForms
-                                       If f.GetType().Name = "MessageBoxForm" AndAlso f.Visible AndAlso Not answered.Contains(f) Then
-                                           answered.Add(f)
-                                           If answered.Count = results.Length Then timer.Stop()
-                                           f.DialogResult = results(answered.Count - 1)
-                                           Return
-                                       End If
-                                   Next
-                               End Sub
-        timer.Start()
-    End Sub
-
     ''' <summary>設定画面を開いて edit で変え、適用する (確認 → 完了 → 登録の注意)</summary>
     Private Shared Sub Apply(ByVal setup As NetworkSetupDialog, ByVal edit As Action(Of SettingDialog))
         TestApp.OnDialog(Of SettingDialog)(Sub(d)
                                                edit(d)
-                                               AnswerMessageBoxes(DialogResult.Yes, DialogResult.OK, DialogResult.OK)
+                                               TestApp.AnswerMessageBox(DialogResult.Yes, DialogResult.OK, DialogResult.OK)
                                                d.btnApplySetting.PerformClick()
                                                d.Close()
                                            End Sub)

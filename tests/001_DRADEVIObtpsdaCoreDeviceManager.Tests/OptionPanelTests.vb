@@ -1,4 +1,3 @@
-Imports Microsoft.Win32
 Imports DRADEVIO.bt.psda.Core.DeviceManager.Utility
 Imports DRADEVIO.bt.psda.Core.DeviceManager.UI.AppOptionUI
 Imports DRADEVIO.bt.psda.Core.DeviceManager.UI.AppOptionUI.AutoProtect
@@ -8,12 +7,8 @@ Public Class OptionPanelTests
 
     <Fact>
     Public Sub Panel1WritesTrayFlagAndOnlineCheckRegistryAndShowsThemAgain()
-        ' Mono のレジストリは起動時の HOME の下にある: 書いた値はテストの後で元に戻す
-        Dim reg As New CRegistry("onlinecheck")
-        Dim existed = Registry.CurrentUser.OpenSubKey("Software\DRADEVIO") IsNot Nothing
-        Dim oldCheck = reg.GetValue("docheck")
-        Dim oldInterval = reg.GetValue("interval")
-        Try
+        Using backup As New OnlineCheckRegistryBackup
+            Dim reg As New CRegistry("onlinecheck")
             Dim context = TestApp.FreshStart().AppContext
             Dim panel As New GeneralOptionDialogPanel1
             Using TestApp.Host(panel)
@@ -34,16 +29,7 @@ Public Class OptionPanelTests
                 Assert.True(again.UpdateDeviceListCheckBox.Checked)
                 Assert.Equal(3, again.UpdateIntervalComboBox.SelectedIndex)
             End Using
-        Finally
-            If Not existed Then
-                Registry.CurrentUser.DeleteSubKeyTree("Software\DRADEVIO", False)
-            ElseIf oldCheck Is Nothing Then
-                Registry.CurrentUser.DeleteSubKeyTree(CRegistry.ROOT_KEY & "\onlinecheck", False)
-            Else
-                reg.SetValue("docheck", oldCheck)
-                reg.SetValue("interval", oldInterval)
-            End If
-        End Try
+        End Using
     End Sub
 
     <Fact>

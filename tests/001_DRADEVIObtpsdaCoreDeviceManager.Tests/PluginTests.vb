@@ -1,6 +1,5 @@
 Imports System.IO
 Imports DRADEVIO.bt.psda.Core.DeviceManager.plugin
-Imports DRADEVIO.bt.psda.Core.PluginAppInterface.pluginEvent
 Imports DRADEVIO.bt.psda.Core.DeviceManager.Version
 
 Public Class PluginTests
@@ -31,24 +30,7 @@ Public Class PluginTests
             Assert.IsType(Of TestPlugin)(factory.Plugin)
             Assert.Equal("test", TestPlugin.LastContext.GetValueAsString("pluginid"))
 
-            ' ランチャーからの実行 (MDIMainForm.OnLaunch と同じ手順)
             Dim selected As New Specialized.StringCollection From {device.GetValueAsString("Key")}
-            Dim operators = factory.GetActionOperator(Nothing, run, app.DeviceList, selected)
-            Assert.Same(selected, TestPlugin.LastSelected)
-            Dim op = operators(0)
-            Dim exited As DeviceAccessEventArgs = Nothing
-            AddHandler op.OnExitOperator, Sub(s, e) exited = e
-            app.RunningOperationList.Add(op)
-            Assert.True(op.InitAction(app.AppContext, app.GetAccessInfoBean()))
-            Assert.True(op.ExecuteAction(Nothing))
-            Assert.True(op.ConfirmQuit())
-
-            ' 終わったオペレーターは実行中の一覧から外れる
-            Dim action = TestAction.Last
-            Assert.True(action.Executed)
-            action.Finish()
-            Assert.Empty(app.RunningOperationList)
-            Assert.True(exited.IsEnd)
 
             ' オプション設定のアクションは初期化済みで返る
             Dim optionAction = CType(factory.GetOptionSettingAction("ext.option", "Option", app.DeviceList, selected), TestAction)

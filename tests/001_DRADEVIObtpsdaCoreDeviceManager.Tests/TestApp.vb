@@ -1,5 +1,6 @@
 Imports System.IO
 Imports DRADEVIO.bt.psda.Core.DeviceManager.AppUtility
+Imports DRADEVIO.bt.psda.Core.DeviceManager.Utility
 
 ''' <summary>
 ''' テスト用のアプリケーション: 設定の保存先 (ApplicationData = XDG_CONFIG_HOME) を一時フォルダに向けて MyApp を作る。
@@ -48,21 +49,23 @@ Public Module TestApp
         timer.Start()
     End Sub
 
-    ''' <summary>次に出るメッセージボックスに result で答える</summary>
-    Public Sub AnswerMessageBox(ByVal result As DialogResult)
+    ''' <summary>続いて出るメッセージボックスに results で順に答える。答えたボックスが返す一覧に入る。</summary>
+    Public Function AnswerMessageBox(ByVal ParamArray results As DialogResult()) As List(Of Form)
+        Dim answered As New List(Of Form)
         Dim timer As New Timer With {.Interval = 50}
         AddHandler timer.Tick, Sub()
                                    For Each f As Form In Application.OpenForms
-                                       If f.GetType().Name = "MessageBoxForm" AndAlso f.Visible Then
-                                           timer.Stop()
-                                           timer.Dispose()
-                                           f.DialogResult = result
+                                       If f.GetType().Name = "MessageBoxForm" AndAlso f.Visible AndAlso Not answered.Contains(f) Then
+                                           answered.Add(f)
+                                           If answered.Count = results.Length Then timer.Stop()
+                                           f.DialogResult = results(answered.Count - 1)
                                            Return
                                        End If
                                    Next
                                End Sub
         timer.Start()
-    End Sub
+        Return answered
+    End Function
 
     ''' <summary>コントロールを載せたフォームを表示する (Load を走らせる)</summary>
     Public Function Host(ByVal c As Control) As Form
@@ -74,3 +77,25 @@ Public Module TestApp
     End Function
 
 End Module
+
+''' <summary>Mono のレジストリは起動時の HOME の下にある: テストが書く onlinecheck の値を後で元に戻す</summary>
+Public Class OnlineCheckRegistryBackup
+    Implements IDisposable
+
+    Private ReadOnly m_Existed As Boolean = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\DRADEVIO") IsNot Nothing
+    Private ReadOnly m_Reg As New CRegistry("onlinecheck")
+    Private ReadOnly m_Check As Object = m_Reg.GetValue("docheck")
+    Private ReadOnly m_Interval As Object = m_Reg.GetValue("interval")
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If Not m_Existed Then
+            Microsoft.Win32.Registry.CurrentUser.DeleteSubKeyTree("Software\DRADEVIO", False)
+        ElseIf m_Check Is Nothing Then
+            Microsoft.Win32.Registry.CurrentUser.DeleteSubKeyTree(CRegistry.ROOT_KEY & "\onlinecheck", False)
+        Else
+            m_Reg.SetValue("docheck", m_Check)
+            m_Reg.SetValue("interval", m_Interval)
+        End If
+    End Sub
+
+End Class

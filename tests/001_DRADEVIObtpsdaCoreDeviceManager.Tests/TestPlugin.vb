@@ -96,7 +96,9 @@ Public Class TestAction
         RaiseEvent OnExitAction(Me, New DeviceAccessEventArgs(True))
     End Sub
 
+    ''' <summary>as a plug-in's window that closes: the end is told through OnExitAction</summary>
     Public Sub Dispose() Implements IDisposable.Dispose
+        Finish()
     End Sub
 
 End Class

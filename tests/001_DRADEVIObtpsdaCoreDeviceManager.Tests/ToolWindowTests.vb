@@ -96,9 +96,17 @@ Public Class ToolWindowTests
             Using opened As New AccessControlFileList
                 app.DeviceList.Clear()
                 Assert.Equal(DialogResult.OK, opened.SetAccessLimitFile(aclFile))
-                Dim entry = opened.EntryList.Single()
-                Assert.Equal("Floor 2", entry.GetValueAsString("GroupName"))
-                Assert.Equal("admin", entry.GetValueAsString("AdministratorPassword"))
+                Dim row = opened.EntryListView.Items.Cast(Of ListViewItem)().Single()
+                Assert.Equal("Floor 2", row.SubItems(2).Text)
+                opened.Show()
+                row.Selected = True
+                Dim password As String = Nothing
+                TestApp.OnDialog(Of AccessControlFileEdit)(Sub(d)
+                                                               password = d.txtAdminPassword.Text
+                                                               d.Close()
+                                                           End Sub)
+                opened.btnEdit.PerformClick()
+                Assert.Equal("admin", password)
                 File.WriteAllText(aclFile, "not xml")
                 Assert.Equal(DialogResult.No, opened.SetAccessLimitFile(aclFile))
             End Using

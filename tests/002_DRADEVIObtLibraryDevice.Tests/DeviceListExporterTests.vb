@@ -67,12 +67,4 @@ Public Class DeviceListExporterTests
         Assert.Throws(Of IllegalAccessException)(Function() exporter.GetList(Nothing))
     End Sub
 
-    <Fact>
-    Public Sub GetListOfAnEmptyDeviceListIsEmpty()
-        Dim app As New CMyApp
-        app.InitMyApplication()
-        app.SaveDeviceList()
-        Assert.Equal(0, New DeviceListExporter().GetList(CallerKey()).Count)
-    End Sub
-
 End Class

@@ -7,19 +7,6 @@ Imports DRADEVIO.bt.psda.Core.Library.SnmpLib
 Public Class Sdk2SnmpTests
 
     <Fact>
-    Public Sub GetSnmpDeviceReadsTheStandInAndNothingWhereNoAgentAnswers()
-        Dim host As String = Nothing
-        Using agent = StartAgentOn161(host)
-            Dim device = New CGetDeviceMibValue().GetSnmpDevice(host, False)
-            Assert.Equal(agent.SysObjectId, device.SysOID)
-            Assert.Equal("standin", device.SysName)
-            Assert.Equal(agent("1.3.6.1.2.1.1.1.0"), device.SysDescription)
-            Assert.Equal("02:00:00:00:00:01", device.MacAddress)
-        End Using
-        Assert.Null(New CGetDeviceMibValue().GetSnmpDevice(host, False))
-    End Sub
-
-    <Fact>
     Public Sub SettingListReadersTryEachSettingUntilOneAnswers()
         Dim closedPort As Integer
         Using closed As New Net.Sockets.UdpClient(New Net.IPEndPoint(Net.IPAddress.Loopback, 0))

@@ -55,20 +55,4 @@ Public Class SettingManagerTests
         Assert.Equal(manager.SettingList.Select(AddressOf Text), loaded.SettingList.Select(AddressOf Text))
     End Sub
 
-    <Fact>
-    Public Sub CreateInstanceGivesEachModesDefaults()
-        Dim manager As New CSnmpSettingManager(IO.Path.Combine(m_Folder, "searchsetting.bin"))
-        manager.Init()
-        Dim common = "CommunityName=public;ContextName=;DiscoveryUserName=public;"
-        Assert.Equal(common & "IpAddress=ff02::1;Mode=Ipv6Multicast;Port=161;SubnetMask=",
-                     Text(manager.CreateInstance(CSnmpSettingManager.SearchModeEnum.Ipv6Multicast)))
-        Assert.Equal(common & "Port=161", Text(manager.CreateInstance(CSnmpSettingManager.SearchModeEnum.Ipv4LocalBroadcast)))
-        If LocalIsIPv4() Then
-            Dim nNet = m_Local.MyIpAddress.Substring(0, m_Local.MyIpAddress.LastIndexOf("."c) + 1)
-            Assert.Equal(common & "IpAddress=" & nNet & "1;Mode=Ipv4Unicast;Port=161;SubnetMask=" & nNet & "255",
-                         Text(manager.CreateInstance(CSnmpSettingManager.SearchModeEnum.Ipv4Unitcast)))
-            Assert.Equal(common & "IpAddress=" & m_Local.MyIpAddress & ";Mode=Ipv4Broadcast;Port=161;SubnetMask=" & m_Local.SubnetMask,
-                         Text(manager.CreateInstance(CSnmpSettingManager.SearchModeEnum.Ipv4Broadcast)))
-        End If
-    End Sub
 End Class

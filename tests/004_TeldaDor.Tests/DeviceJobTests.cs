@@ -113,6 +113,44 @@ namespace TeldaDor.Tests
         }
 
         [Fact]
+        public void CollectiveJobsAfterARetrieveReachEachDeviceOverItsOwnSession()
+        {
+            using (var other = new OpenApiEndpoint())
+            {
+                other.Start(0);
+                var a = CurrentDevice(device.Port);
+                var b = CurrentDevice(other.Port);
+                // "Retrieve from device" on B leaves the SDK connected and logged in to B
+                bool all = false;
+                Assert.True(MainForm.DevConnect(MainForm.fdInfo.cls_lSDKv2, b, false, ref all));
+                Assert.True(MainForm.DevLogin(MainForm.fdInfo.cls_lSDKv2, b, false, ref all));
+                var errors = new System.Collections.Generic.List<FdErrorDetailsJobToDevice>();
+                // as MainForm's collective runs: each ticked device in turn is the current one (bit 2)
+                System.Action<FdSDKIF.eOpenAPISDKIFKind> onEachDevice = kind =>
+                {
+                    foreach (var current in new[] { a, b })
+                    {
+                        a.Attribute &= ~2u; b.Attribute &= ~2u; current.Attribute |= 2u;
+                        Assert.Equal(DialogResult.OK, RunJob(kind, (s, e) => errors.Add(e.Detail)));
+                    }
+                };
+                MainForm.startupMode = MainForm.StartupMode.AddCollectively;
+                MainForm.fdInfo.DevFontInfoList2.Add(Pending("both.sfp", "\x1B*c30D\x1B)s64W@@", FdPdlType.PCL5, FdFileType.Font, 30));
+                onEachDevice(FdSDKIF.eOpenAPISDKIFKind.AddFonts);
+                Assert.Contains(device.Fonts, f => f.Id == 30 && f.Source == "Hdd");
+                Assert.Contains(other.Fonts, f => f.Id == 30 && f.Source == "Hdd");
+
+                MainForm.startupMode = MainForm.StartupMode.DeleteCollectively;
+                MainForm.fdInfo.DevFontInfoList3.Add(new FdDevFontInfo { PdlType = FdPdlType.PCL5, FileType = FdFileType.Font, Source = FdSource.Hdd,
+                    Name = "telda_both.sfp", Id = 30, ExecFlags = FdExecFlags.Deleting });
+                onEachDevice(FdSDKIF.eOpenAPISDKIFKind.DeleteFonts);
+                Assert.Empty(errors);
+                Assert.DoesNotContain(device.Fonts, f => f.Source == "Hdd");
+                Assert.DoesNotContain(other.Fonts, f => f.Source == "Hdd");
+            }
+        }
+
+        [Fact]
         public void CollectiveAddReportsAnUnreachableDeviceThroughTheErrorEvent()
         {
             var listener = new TcpListener(IPAddress.Loopback, 0);

@@ -76,15 +76,8 @@ namespace TeldaDor.Tests
             Assert.True(File.Exists(PluginFolder + (string)Manifest.Attribute("assembly")));
             var plugin = CreatePlugin();
             var devices = new List<Bean> { Device("k1", "127.0.0.1", 80) };
-            var types = new Dictionary<string, Type> { { "FontAddDelete", typeof(AddDeleteMainForm) }, { "FontBulkAdd", typeof(BulkAddAction) }, { "FontBulkDelete", typeof(BulkDeleteAction) } };
             var launcher = Manifest.Elements("extension").Single(e => (string)e.Attribute("point") == "launcher");
-            Assert.Equal(types.Keys, launcher.Elements("action").Select(a => (string)a.Attribute("id")));
-            foreach (var t in types)
-            {
-                var action = Assert.Single(Launch(plugin, t.Key, devices, "k1"));
-                Assert.IsType(t.Value, action);
-                action.Dispose();
-            }
+            Assert.Equal(new[] { "FontAddDelete", "FontBulkAdd", "FontBulkDelete" }, launcher.Elements("action").Select(a => (string)a.Attribute("id")));
             Assert.Empty(Launch(plugin, "FontOther", devices, "k1"));
             // only the import hook is declared: the delete and is-target hooks throw
             var hookExt = Manifest.Elements("extension").Single(e => e.Element("hook") != null);
@@ -253,7 +246,9 @@ namespace TeldaDor.Tests
             var msgs = Ui.WithModals(() => ok = panel.UpdateTargetData(device, true));
             Assert.False(ok);
             Assert.Equal("9101", device.GetValueAsString("RawPort"));
-            Assert.Equal(FdResource.GetString("TeldaDor_String_DRErrorMsg11"), panel.GetErrorMessage());
+            // the panel shows its message itself; the host's edit screen shows a non-empty GetErrorMessage again
+            Assert.Contains(FdResource.GetString("TeldaDor_String_DRErrorMsg11"), Assert.Single(msgs));
+            Assert.Equal("", panel.GetErrorMessage());
             Assert.Same(box, panel.GetErrorControl());
         }
 

@@ -6,10 +6,10 @@ namespace TeldaDor.Tests
 {
     public class SavedDataTests
     {
-        /// <summary>What the device list, search range and default password saves write is what the start reads
+        /// <summary>What the device list and search range saves write is what the start reads
         /// (MainForm.Main: GetFdDataToBinFile, BinDataToDevInfoList, BinDataToDevSrchInfo).</summary>
         [Fact]
-        public void SavedDevicesRangesAndDefaultsAreReadAtTheNextStart()
+        public void SavedDevicesAndRangesAreReadAtTheNextStart()
         {
             using (new RegistryBackup())
             {
@@ -17,19 +17,15 @@ namespace TeldaDor.Tests
                 var dev = new FdDevInfo { RegDevName = "stand-in", IpAddress = "127.0.0.1", ModelName = "Model A", OpenApiLoginName = "user",
                     OpenApiPassword = "secret", SaveOpenApiPwd = true, OpenApiPortNum = 8080, AdminPassword = "12345678", SaveAdminPwd = false,
                     Attribute = (uint)(FdDevInfo.eAttribute.laNew | FdDevInfo.eAttribute.laManualAdd) };
-                var dns = new FdDevInfo { RegDevName = "by name", DnsName = "localhost", Attribute = (uint)FdDevInfo.eAttribute.laExist };
+                var dns = new FdDevInfo { RegDevName = "by name", DnsName = "localhost", ModelName = new string('m', 300), Attribute = (uint)FdDevInfo.eAttribute.laExist };
                 var deleted = new FdDevInfo { RegDevName = "gone", IpAddress = "127.0.0.2", Attribute = (uint)FdDevInfo.eAttribute.laDelete };
                 var searched = new FdDevInfo { RegDevName = "search only", IpAddress = "127.0.0.3", Attribute = 4u };   // picked from a search, not registered
                 fdInfo.DevInfoList.AddRange(new[] { dev, dns, deleted, searched });
                 fdInfo.DevSrchInfoList.Add(new FdDevSrchInfo { IPAddress = "127.0.0.1", SubnetMask = "255.0.0.0", Snmpv1ComName = "private", SnmpPortNum = 16100 });
-                fdInfo.DefaultInfo = new FdDefaultInfo { DefaultOnOff = true, OpenApiLoginName = "admin", OpenApiPassword = "pw", SaveOpenApiPwd = true,
-                    AdminPassword = "0000", SaveAdminPwd = true };
 
-                // the saves of MainForm (device list, then default passwords)
+                // MainForm's save of the device list (the default passwords: FormTests.DefaultDevicePasswordsAreStored)
                 fdInfo.ClearRegDevInfoDEL();
                 fdInfo.DevInfoListToBinData();
-                fdInfo.BinData.SetFdDataToBinRegistryKey();
-                fdInfo.DefaultInfoToBinData();
                 fdInfo.BinData.SetFdDataToBinRegistryKey();
 
                 using (var key = Microsoft.Win32.Registry.CurrentUser.OpenSubKey(FdRegIO.RegistryKeyName))
@@ -50,9 +46,6 @@ namespace TeldaDor.Tests
 
                 var s = (FdDevSrchInfo)Assert.Single(next.DevSrchInfoList);
                 Assert.Equal(new object[] { "127.0.0.1", "255.0.0.0", "private", 16100 }, new object[] { s.IPAddress, s.SubnetMask, s.Snmpv1ComName, s.SnmpPortNum });
-
-                Assert.True(next.DefaultInfo.DefaultOnOff);
-                Assert.Equal(new[] { "admin", "pw", "0000" }, new[] { next.DefaultInfo.OpenApiLoginName, next.DefaultInfo.OpenApiPassword, next.DefaultInfo.AdminPassword });
             }
         }
 
@@ -70,23 +63,6 @@ namespace TeldaDor.Tests
                 Assert.Empty(fdInfo.DevSrchInfoList);
                 Assert.False(fdInfo.DefaultInfo.DefaultOnOff);
             }
-        }
-
-        /// <summary>FdFileIO strings and ints through the shipped FdBinDataDefault record.</summary>
-        [Fact]
-        public void DefaultRecordRoundTripsThroughBytes()
-        {
-            var rec = new FdBinDataDefault("管理者", true, "user", null, false, true);
-            byte[] bt = new byte[rec.BinDataDefaultLength()];
-            int offset = 0;
-            rec.SetBinDataDefault(ref offset, ref bt);
-            Assert.Equal(bt.Length, offset);
-
-            var back = new FdBinDataDefault();
-            offset = 0;
-            back.GetBinDataDefault(ref offset, bt);
-            Assert.Equal(new object[] { bt.Length, "管理者", true, "user", "", false, true },
-                new object[] { back.Length, back.AdminPwd, back.SaveAdminPwd, back.OpenApiUserName, back.OpenApiPwd, back.SaveOpenApiIdPwd, back.DataDefaultChk });
         }
     }
 }

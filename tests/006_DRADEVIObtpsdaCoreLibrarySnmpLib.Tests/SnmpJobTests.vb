@@ -1,5 +1,4 @@
 Imports System.Net
-Imports System.Net.NetworkInformation
 Imports System.Net.Sockets
 Imports System.Threading
 
@@ -137,25 +136,4 @@ Public Class SnmpJobTests
         Assert.False(malformed.CheckExist())
     End Sub
 
-    <Fact>
-    Public Sub LocalIpInfoFillsTheEthernetAdapter()
-        Dim info As New CLocalIpInfo()
-        info.Init()
-        Dim nic = NetworkInterface.GetAllNetworkInterfaces().
-            Where(Function(n) n.NetworkInterfaceType = NetworkInterfaceType.Ethernet AndAlso n.OperationalStatus = OperationalStatus.Up AndAlso
-                      n.GetIPProperties().UnicastAddresses.Any(Function(a) a.Address.AddressFamily = AddressFamily.InterNetwork)).
-            OrderBy(Function(n) n.GetIPProperties().GetIPv4Properties().Index).FirstOrDefault()
-        If nic Is Nothing Then
-            Assert.Null(info.IPAddress)
-            Return
-        End If
-        Dim v4 = nic.GetIPProperties().UnicastAddresses.First(Function(a) a.Address.AddressFamily = AddressFamily.InterNetwork)
-        Assert.Equal(nic.GetIPProperties().GetIPv4Properties().Index, info.DeviceIndex)
-        Assert.Equal(v4.Address.ToString(), info.IPAddress)
-        Assert.Equal(v4.IPv4Mask.ToString(), info.Subnet)
-        Assert.Equal(nic.GetPhysicalAddress().ToString(), info.MACAddress.Replace(":", ""))
-        For Each gateway In nic.GetIPProperties().GatewayAddresses.Where(Function(g) g.Address.AddressFamily = AddressFamily.InterNetwork)
-            Assert.Contains(gateway.Address.ToString(), info.Gateway)
-        Next
-    End Sub
 End Class

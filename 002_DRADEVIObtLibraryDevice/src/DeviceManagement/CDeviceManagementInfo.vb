@@ -29,9 +29,9 @@ Namespace DeviceManagement
             SysObjectId = device.GetValueAsString("sysObjectID")
             SysName = device.GetValueAsString("sysName")
             FWVersion = device.GetValueAsString("FirmWareVersion")
-            OpenApiInfo = New COpenApiInfo(If(device.GetValueAsBean("OpenAPI"), New Bean))
+            OpenApiInfo = New COpenApiInfo(device.GetValueAsBean("OpenAPI"))
             AdminInfo = New CAdminInfo(device)
-            SnmpInfo = New CSnmpInfo(If(device.GetValueAsBean("SNMP"), New Bean))
+            SnmpInfo = New CSnmpInfo(device.GetValueAsBean("SNMP"))
         End Sub
     End Class
 

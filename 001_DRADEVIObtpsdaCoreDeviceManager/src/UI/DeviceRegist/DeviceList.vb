@@ -87,6 +87,7 @@ Public Class DeviceList
         Dim found As CSNMPDevice = reader.GetSnmpDevice(device.GetValueAsString("HostAddress"))
         If found IsNot Nothing Then
             CSnmpDeviceConverter.SnmpToBean(found, device)
+            ComControl.CGetOpenApiVersion.GetOpenApiVersion(device)
         End If
         If found Is Nothing OrElse CDeviceUtility.IsDuplicate(device, MainModule.MyApp.DeviceList) Then
             errorKeys.Add(device.GetValueAsString("Key"))

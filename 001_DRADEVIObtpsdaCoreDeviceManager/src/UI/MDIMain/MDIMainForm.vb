@@ -95,7 +95,7 @@ Partial Public Class MDIMainForm
                                Application.ProductName, MessageBoxButtons.YesNo, MessageBoxIcon.Warning) = DialogResult.Yes Then
                 '実行中の場合もチェックボックスがONの場合はアプリを閉じる
                 'バックグラウンドで実行中のプラグインは無視して終わる。
-                For Each PluginOp As plugin.CPluginOperator In MyApp.RunningOperationList
+                For Each PluginOp As plugin.CPluginOperator In MyApp.RunningOperationList.ToArray()
                     Try
                         ' The operator is collected before DisposePlugin. It is therefore removed
                         ' from the running list even when disposal throws.
@@ -113,8 +113,8 @@ Partial Public Class MDIMainForm
             'アンロードが済んでいないのでリストから削除していない場合に
             '削除しようとするとエラーになるので、アンロード処理前に削除する。
         End If
-        ' Removal happens after the For Each over RunningOperationList has finished. Removing
-        ' inside that loop would invalidate the enumerator.
+        ' The loop above runs over a copy: an operator that DisposePlugin ends leaves
+        ' RunningOperationList through its exit event while the loop runs.
         Try
             For Each PluginOp As plugin.CPluginOperator In DisposedPlugins
                 MyApp.RunningOperationList.Remove(PluginOp)

@@ -46,13 +46,12 @@ namespace TeldaDor.PluginGui.DevicePanel
 			int port;
 			if (!int.TryParse(txtRawPort.Text, out port) || port < 1 || port > 65535)
 			{
-				m_ErrorMessage = FdResource.GetString("TeldaDor_String_DRErrorMsg11");
+				// the message is shown here, as the host's own pages do: GetErrorMessage stays empty
 				txtRawPort.Focus();
-				MessageBox.Show(m_ErrorMessage, FdResource.GetString("TeldaDor_String_TITLEMessageBox"),
+				MessageBox.Show(FdResource.GetString("TeldaDor_String_DRErrorMsg11"), FdResource.GetString("TeldaDor_String_TITLEMessageBox"),
 					MessageBoxButtons.OK, MessageBoxIcon.Warning);
 				return false;
 			}
-			m_ErrorMessage = "";
 			target.SetValue(FntDLConst.RAWPORT, port.ToString());
 			return true;
 		}

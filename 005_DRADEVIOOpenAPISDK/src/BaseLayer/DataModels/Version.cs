@@ -42,11 +42,6 @@ namespace DRADEVIO.OpenAPISDK.BaseLayer.DataModels
 			m_Extension = extension;
 		}
 
-		public string Extension
-		{
-			get { return m_Extension; }
-		}
-
 		public override string ToString()
 		{
 			return base.ToString() + (m_Extension == null ? "" : " " + m_Extension);

@@ -96,12 +96,6 @@ Public Class AccessControlFileList
         End Get
     End Property
 
-    Friend ReadOnly Property EntryList() As List(Of Bean)
-        Get
-            Return m_EntryList
-        End Get
-    End Property
-
     Private Sub showEntries()
         EntryListView.Items.Clear()
         For Each entry As Bean In m_EntryList
