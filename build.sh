@@ -11,7 +11,7 @@ rm -f TestResults/*.xml
 status=0
 # Runs one test assembly; Mono can hang at exit after the runner has written its results: give it 30 s, then stop it.
 run_assembly() {
-  setsid timeout 300 xvfb-run -a -s "-screen 0 1280x1024x24" mono "$runner" "$1" -noshadow -parallel none -xml "$2" &
+  setsid timeout 120 xvfb-run -a -s "-screen 0 1280x1024x24" mono "$runner" "$1" -noshadow -parallel none -xml "$2" &
   local pid=$! waited=0
   while kill -0 $pid 2>/dev/null && [ $waited -lt 30 ]; do
     sleep 1
@@ -28,12 +28,14 @@ for dll in tests/*/bin/Debug/net48/*.Tests.dll; do
   [ -f "$dll" ] || continue
   xml="TestResults/$(basename "$dll" .dll).xml"
   run_assembly "$dll" "$xml"
-  if [ ! -f "$xml" ]; then
-    # the runner died before writing any result (seen: a native crash of Mono at exit): run it once more
+  for again in 1 2; do
+    [ -f "$xml" ] && break
+    # the runner died or hung before writing any result (seen: Mono crashing or hanging as it unloads
+    # the tests after the last one finished): run it again, at most twice
     echo "$(basename "$dll"): no results (the runner ended early); running it again"
     run_assembly "$dll" "$xml"
-    [ -f "$xml" ] || { echo "$(basename "$dll"): no results again"; lost=$((${lost:-0} + 1)); }
-  fi
+  done
+  [ -f "$xml" ] || { echo "$(basename "$dll"): no results again"; lost=$((${lost:-0} + 1)); }
 done
 LOST=${lost:-0} python3 - <<'PY' || status=1
 import glob, os, sys
