@@ -56,10 +56,11 @@ namespace DeviceStandIn
         /// <summary>Listens on address (127.0.0.1 when null):port (0 picks a free one) until Stop.</summary>
         public void Start(int port, IPAddress address = null)
         {
-            m_listener = new TcpListener(address ?? IPAddress.Loopback, port);
+            address = address ?? IPAddress.Loopback;
+            m_listener = new TcpListener(address, port);
             m_listener.Start();
             Port = ((IPEndPoint)m_listener.LocalEndpoint).Port;
-            m_agent?.SetValue(OpenApiUriOid, 's', "http://" + (address ?? IPAddress.Loopback) + ":" + Port + "/OpenAPI");
+            m_agent?.SetValue(OpenApiUriOid, 's', "http://" + address + ":" + Port + "/OpenAPI");
             m_thread = new Thread(Serve) { IsBackground = true, Name = "DeviceStandIn OpenAPI" };
             m_thread.Start(m_listener);
         }

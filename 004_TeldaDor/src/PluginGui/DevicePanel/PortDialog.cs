@@ -13,7 +13,6 @@ namespace TeldaDor.PluginGui.DevicePanel
 	{
 		private Label lblRawPort;
 		private TextBox txtRawPort;
-		private string m_ErrorMessage = "";
 
 		public PortDialog()
 		{
@@ -46,7 +45,7 @@ namespace TeldaDor.PluginGui.DevicePanel
 			int port;
 			if (!int.TryParse(txtRawPort.Text, out port) || port < 1 || port > 65535)
 			{
-				// the message is shown here, as the host's own pages do: GetErrorMessage stays empty
+				// the message is shown here, as the host's own pages do
 				txtRawPort.Focus();
 				MessageBox.Show(FdResource.GetString("TeldaDor_String_DRErrorMsg11"), FdResource.GetString("TeldaDor_String_TITLEMessageBox"),
 					MessageBoxButtons.OK, MessageBoxIcon.Warning);
@@ -56,9 +55,10 @@ namespace TeldaDor.PluginGui.DevicePanel
 			return true;
 		}
 
+		/// <summary>always empty: UpdateTargetData shows its message itself</summary>
 		public string GetErrorMessage()
 		{
-			return m_ErrorMessage;
+			return "";
 		}
 
 		public Control GetErrorControl()
