@@ -20,6 +20,7 @@ namespace DeviceStandIn
     {
         public const string OpenApiUriOid = "1.3.6.1.4.1.18334.1.1.2.1.5.7.8.1.1.5.1";
         const string SysNameOid = "1.3.6.1.2.1.1.5.0", MacOid = "1.3.6.1.2.1.2.2.1.6.1";
+        const string Versions = "<OpenAPIVersion><Major>1</Major><Minor>0</Minor></OpenAPIVersion><OpenAPIVersion><Major>3</Major><Minor>0</Minor></OpenAPIVersion>";
 
         public class Font
         {
@@ -138,7 +139,7 @@ namespace DeviceStandIn
                 .ChildNodes.OfType<XmlElement>().First();
             string name = msg.LocalName, res = name.Replace("AppReq", "AppRes");
             if (name == "AppReqGetModel")
-                return "<" + res + "><ProductMode>Normal</ProductMode></" + res + ">";
+                return "<" + res + "><ProductMode>Normal</ProductMode>" + Versions + "</" + res + ">";
             if (Text(doc.DocumentElement, "UserName") != User || Text(doc.DocumentElement, "Password") != Password)
             {
                 fault = "Authentication";
@@ -152,7 +153,7 @@ namespace DeviceStandIn
                     return "<" + res + "><ModelName>" + Esc(ModelName) + "</ModelName><SysName>" + Esc(m_agent?[SysNameOid] ?? "standin")
                         + "</SysName><MacAddress>" + mac + "</MacAddress><ProductMode>Normal</ProductMode><Ram>true</Ram><Hdd>true</Hdd>"
                         + "<PdlList><Pdl><Type>PCL5</Type><Control></Control></Pdl><Pdl><Type>PS</Type><Control></Control></Pdl></PdlList>"
-                        + "<OpenAPIVersion><Major>1</Major><Minor>0</Minor></OpenAPIVersion><OpenAPIVersion><Major>3</Major><Minor>0</Minor></OpenAPIVersion></" + res + ">";
+                        + Versions + "</" + res + ">";
                 case "AppReqLogin":
                     if (Text(msg, "AdminPassword") != AdminPassword)
                     {

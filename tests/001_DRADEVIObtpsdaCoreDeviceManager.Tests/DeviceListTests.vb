@@ -73,10 +73,6 @@ Public Class DeviceListTests
                                                    sysName = d.Panel1.txtSysName_No.Text
                                                    FillRequired(d, "Printer A")
                                                    d.Panel3.txtOpenApiPort.Text = openApi.Port.ToString()
-                                                   d.Panel3.txtOpenApiLoginName.Text = "user"
-                                                   d.Panel3.chkIsOpenApiPasswordSaved.Checked = True
-                                                   d.Panel3.txtOpenApiPassword.Text = "password"
-                                                   d.Panel3.txtOpenApiPassword_Confirm.Text = "password"
                                                    d.Panel1.cmbGroupName.Text = "Floor 2"
                                                    d.Panel1.chkSaveAdminPassword_Acs.Checked = True
                                                    d.Panel1.txtAdminPassword.Text = "pw"

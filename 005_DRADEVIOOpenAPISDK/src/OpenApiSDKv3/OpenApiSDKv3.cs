@@ -80,6 +80,18 @@ namespace DRADEVIO.OpenApiSDKv3.Outer
 		}
 
 		/// <summary>
+		/// 対応する OpenAPI のバージョン (no OpenAPI user needed: AppReqGetModel answers them too). null when the device does not answer.
+		/// </summary>
+		public cVersion[] GetOpenAPIVersions(string host, int port, bool useSsl)
+		{
+			AppRequest req = new AppRequest(host, port, useSsl, "", "", Version());
+			XmlDocument res;
+			if (Send(req, "AppReqGetModel", "<AppReqGetModel/>", null, out res) != RESULT_OK)
+				return null;
+			return ReadDeviceInfo(res.DocumentElement).OpenAPIVersions;
+		}
+
+		/// <summary>
 		/// 接続: opens the session with the OpenAPI user and reads the device information.
 		/// </summary>
 		public int Connect(string host, int port, bool useSsl, string userName, string password)
