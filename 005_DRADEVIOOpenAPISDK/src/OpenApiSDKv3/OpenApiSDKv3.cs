@@ -72,11 +72,8 @@ namespace DRADEVIO.OpenApiSDKv3.Outer
 		/// </summary>
 		public string GetModel(string host, int port, bool useSsl)
 		{
-			AppRequest req = new AppRequest(host, port, useSsl, "", "", Version());
-			XmlDocument res;
-			if (Send(req, "AppReqGetModel", "<AppReqGetModel/>", null, out res) != RESULT_OK)
-				return null;
-			return Text(res.DocumentElement, "ProductMode");
+			XmlElement res = GetModelAnswer(host, port, useSsl);
+			return res == null ? null : Text(res, "ProductMode");
 		}
 
 		/// <summary>
@@ -84,11 +81,16 @@ namespace DRADEVIO.OpenApiSDKv3.Outer
 		/// </summary>
 		public cVersion[] GetOpenAPIVersions(string host, int port, bool useSsl)
 		{
+			XmlElement res = GetModelAnswer(host, port, useSsl);
+			return res == null ? null : ReadDeviceInfo(res).OpenAPIVersions;
+		}
+
+		/// <summary>AppReqGetModel without an OpenAPI user: the answer, or null when the device does not answer</summary>
+		private XmlElement GetModelAnswer(string host, int port, bool useSsl)
+		{
 			AppRequest req = new AppRequest(host, port, useSsl, "", "", Version());
 			XmlDocument res;
-			if (Send(req, "AppReqGetModel", "<AppReqGetModel/>", null, out res) != RESULT_OK)
-				return null;
-			return ReadDeviceInfo(res.DocumentElement).OpenAPIVersions;
+			return Send(req, "AppReqGetModel", "<AppReqGetModel/>", null, out res) == RESULT_OK ? res.DocumentElement : null;
 		}
 
 		/// <summary>
