@@ -1225,7 +1225,7 @@ namespace TeldaDor {
 						goto NxtChk;
 					}
 					
-					((FdDevInfo)fdInfo.DevInfoList[0]).Attribute |= FDDBG_SDK_SDK_SEARCH_DUMMY;
+					fdDevInfo.Attribute |= FDDBG_SDK_SDK_SEARCH_DUMMY;
 
 					bAllFlg = false;
 					if (!DevLogin(fdInfo.cls_lSDKv2,fdDevInfo,false,ref bAllFlg)) {
@@ -1235,7 +1235,7 @@ namespace TeldaDor {
 						goto NxtChk;
 					}
 
-					((FdDevInfo)fdInfo.DevInfoList[0]).Attribute |= FDDBG_SDK_SDK_CONNECT_DUMMY;
+					fdDevInfo.Attribute |= FDDBG_SDK_SDK_CONNECT_DUMMY;
 					waitForm1.Close();
 
 					DialogResult result = DialogResult.None;
@@ -1271,14 +1271,14 @@ namespace TeldaDor {
 						fdInfo.ClearRegDevInfoDEL();
 						fdInfo.DevInfoListToBinData();
 						fdInfo.BinData.SetFdDataToBinRegistryKey();
-						((FdDevInfo)fdInfo.DevInfoList[0]).Attribute |= 128u;
+						fdDevInfo.Attribute |= 128u;
 
 					}
 				} else {
 					System.Diagnostics.Trace.WriteLineIf( TrcSwitch.TraceInfo, "[MainForm.Main] Start normal mode ..." );
 				}
 				if (fdInfo.DevSrchInfoList == null) {
-					fdInfo.DevSrchInfoList.Add( new FdDevSrchInfo() );
+					fdInfo.DevSrchInfoList = new ArrayList();
 				}
 
 				if (fdInfo.DevSrchInfoList.Count == 0) {
