@@ -217,6 +217,9 @@ namespace TeldaDor.Tests
                 host.Calls.Clear();
                 access.Clear();
                 var del = Open<BulkDeleteMainForm>(Assert.Single(Launch(plugin, "FontBulkDelete", devices, "k1")), host, access);
+                // the device choice cancelled: no device was accessed, so none is ended
+                Ui.WithModals(() => Ui.Click(del, "RetrieveDeviceButton"), f => f.DialogResult = DialogResult.Cancel);
+                Assert.Empty(access);
                 msgs = Ui.WithModals(() => Ui.Click(del, "RetrieveDeviceButton"), Confirm);
                 Assert.Empty(msgs);
                 var fonts = Ui.Find<ListView>(del, "DeleteFontFormListView");

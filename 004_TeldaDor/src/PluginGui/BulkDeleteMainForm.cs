@@ -322,8 +322,8 @@ namespace TeldaDor.PluginGui
     private void RetrieveDeviceButton_Click(object sender, EventArgs e)
     {
       // Kept outside the try so the finally block can release the device that was locked. It stays
-      // 0 until a device is chosen.
-      int ix = 0;
+      // -1 until a device is chosen.
+      int ix = -1;
       try
       {
         bool result = false;
@@ -485,11 +485,14 @@ namespace TeldaDor.PluginGui
       finally
       {
         // Uses ix, the index picked in the dialog, rather than devInfoSaved, which may point at a
-        // temporary entry. If the dialog was cancelled or failed, ix stays 0 and item 0 is ended
-        // and unlocked even though it was never locked; an empty DevInfoList throws here.
-        FdDevInfo devInfo = (FdDevInfo)fdInfo.DevInfoList[ix];
-        EndDeviceAccess(devInfo, 0, "", "");
-        EndDeviceLock(devInfo);
+        // temporary entry. If the dialog was cancelled or failed, ix stays -1 and nothing is
+        // released.
+        if (0 <= ix)
+        {
+          FdDevInfo devInfo = (FdDevInfo)fdInfo.DevInfoList[ix];
+          EndDeviceAccess(devInfo, 0, "", "");
+          EndDeviceLock(devInfo);
+        }
       }
     }
 
