@@ -105,7 +105,7 @@ namespace TeldaDor.PluginImple
 
         private bool GetRegistryKeyToByteData(ref byte[] rbt)
         {
-            RegistryKey rgKey = Registry.LocalMachine.OpenSubKey(@"SOFTWARE\SYVOZA JALNEVO\Font Management Utility", true);
+            RegistryKey rgKey = Registry.LocalMachine.OpenSubKey(@"SOFTWARE\SYVOZA JALNEVO\Font Management Utility", false);
 
             if (rgKey != null)
             {
