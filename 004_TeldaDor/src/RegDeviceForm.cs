@@ -121,7 +121,7 @@ namespace TeldaDor
 
 				// PSDA import is offered only when this key exists and holds a value named
 				// InstallPath. The value's data is not read.
-				RegistryKey regkey = Registry.LocalMachine.OpenSubKey(@"SOFTWARE\DRADEVIO\PSDAV2", true );
+				RegistryKey regkey = Registry.LocalMachine.OpenSubKey(@"SOFTWARE\DRADEVIO\PSDAV2", false );
 				
 				if ( regkey != null )
 				{
