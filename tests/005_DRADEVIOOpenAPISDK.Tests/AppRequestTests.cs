@@ -9,6 +9,7 @@ using DRADEVIO.OpenAPISDK.BaseLayer.DataModels;
 using DRADEVIO.OpenAPISDK.Common.SdkException;
 using Xunit;
 using AppRequest = DRADEVIO.OpenAPISDK.BaseLayer.AppRequest.AppRequest;
+using AppResponse = DRADEVIO.OpenAPISDK.BaseLayer.AppRequest.AppResponse;
 
 namespace DRADEVIO.OpenAPISDK.Tests
 {
@@ -68,6 +69,24 @@ namespace DRADEVIO.OpenAPISDK.Tests
 			Assert.Contains("SOAPAction: \"http://www.dradevio.com/service/ExtOpenAPI#AppReqGetX\"", head);
 			Assert.Contains("POST /OpenAPI ", head);
 			Assert.Equal("<AppResGetX><Value>1</Value></AppResGetX>", res.OuterXml);
+		}
+
+		[Fact]
+		public void RequestWithHugeAttachReadsTheAnswerOverALongerOlderTempFile()
+		{
+			TcpListener listener = new TcpListener(IPAddress.Loopback, 0);
+			listener.Start();
+			int port = ((IPEndPoint)listener.LocalEndpoint).Port;
+			Thread t = new Thread(() => CaptureOne(listener, "<SOAP-ENV:Envelope xmlns:SOAP-ENV=\"http://schemas.xmlsoap.org/soap/envelope/\"><SOAP-ENV:Body><AppResGetX/></SOAP-ENV:Body></SOAP-ENV:Envelope>"));
+			t.Start();
+			string temp = Path.GetTempFileName();
+			File.WriteAllText(temp, new string('x', 4096));
+			AppRequest req = new AppRequest("127.0.0.1", port, false, "user", "pass", new ExVersion(1, 2, null));
+			AppResponse res = req.RequestWithHugeAttach("AppReqGetX", 0, 1000, "<AppReqGetX/>", null, temp);
+			t.Join(10000);
+			listener.Stop();
+			File.Delete(temp);
+			Assert.Equal("<AppResGetX />", res.OpenAPIMessage.OuterXml);
 		}
 
 		[Fact]

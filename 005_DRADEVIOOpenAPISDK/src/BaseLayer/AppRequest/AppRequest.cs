@@ -1037,7 +1037,7 @@ namespace DRADEVIO.OpenAPISDK.BaseLayer.AppRequest
 					byte[] rdataBin = System.Text.Encoding.UTF8.GetBytes(soapResponseMessage);
 					byte[] buffer = new Byte[2048];
 					int readsize = 0;
-					using(BinaryWriter bw = new BinaryWriter( File.OpenWrite(tempFilePathName)))
+					using(BinaryWriter bw = new BinaryWriter( File.Create(tempFilePathName)))
 					{
 						bw.Write(rdataBin,0,rdataBin.Length);
 						while ((readsize = br.Read(buffer,0,2048))>0)
@@ -1138,7 +1138,7 @@ namespace DRADEVIO.OpenAPISDK.BaseLayer.AppRequest
                         int readsize = 0;
 						//error message receive
 						br = new BinaryReader(response.GetResponseStream());
-                        using (BinaryWriter bw = new BinaryWriter(File.OpenWrite(tempFilePathName)))
+                        using (BinaryWriter bw = new BinaryWriter(File.Create(tempFilePathName)))
                         {
                             while (true)
                             {
