@@ -218,6 +218,7 @@ namespace DRADEVIO.OpenAPISDK.BaseLayer.DevRequest
 			// its own socket, so both can accept at once.
 			IPEndPoint localEP = new IPEndPoint(IPAddress.Any,this.ListeningPort);
 			this.m_Sock = new Socket(AddressFamily.InterNetwork, SocketType.Stream, ProtocolType.Tcp);
+			bool counted = false;
 
 			try
 			{
@@ -228,10 +229,10 @@ namespace DRADEVIO.OpenAPISDK.BaseLayer.DevRequest
 				// begins.
 				System.Threading.Thread.Sleep(100);
 
-				// Counted only after Bind and Listen succeed; the finally block still decrements
-				// it, so a failed Bind leaves the count one lower than zero until the other
-				// listener balances it, and Dispose waits on this count reaching zero.
-				this.m_ListenerCount++;
+				// Counted only after Bind and Listen succeed; the finally block decrements it
+				// only in that case, and Dispose waits on this count reaching zero.
+				Interlocked.Increment(ref this.m_ListenerCount);
+				counted = true;
 				if (m_Log != null)
 				{
 					m_Log.Info(m_HostIpAddr, "Listener start");
@@ -262,7 +263,10 @@ namespace DRADEVIO.OpenAPISDK.BaseLayer.DevRequest
 			}
 			finally
 			{
-				m_ListenerCount--;
+				if (counted)
+				{
+					Interlocked.Decrement(ref m_ListenerCount);
+				}
 				if (m_Log != null)
 				{
 					m_Log.Trace(m_HostIpAddr, "<- private void DevReqServerThread()");
@@ -282,6 +286,7 @@ namespace DRADEVIO.OpenAPISDK.BaseLayer.DevRequest
 			// never wake each other.
 			IPEndPoint localEP = new IPEndPoint(IPAddress.IPv6Any, this.ListeningPort);
 			this.m_SockV6 = new Socket(AddressFamily.InterNetworkV6, SocketType.Stream, ProtocolType.Tcp);
+			bool counted = false;
 
 			try
 			{
@@ -290,8 +295,9 @@ namespace DRADEVIO.OpenAPISDK.BaseLayer.DevRequest
 				this.m_SockV6.Listen(100);
 				System.Threading.Thread.Sleep(100);
 
-				// Shares m_ListenerCount with the IPv4 thread; the ++ and -- are not interlocked.
-				this.m_ListenerCount++;
+				// Shares m_ListenerCount with the IPv4 thread; the increment and decrement are interlocked.
+				Interlocked.Increment(ref this.m_ListenerCount);
+				counted = true;
 				if (m_Log != null)
 				{
 					m_Log.Info(m_HostIpAddr, "Listener start");
@@ -316,7 +322,10 @@ namespace DRADEVIO.OpenAPISDK.BaseLayer.DevRequest
 			}
 			finally
 			{
-				m_ListenerCount--;
+				if (counted)
+				{
+					Interlocked.Decrement(ref m_ListenerCount);
+				}
 				if (m_Log != null)
 				{
 					m_Log.Trace(m_HostIpAddr, "<- private void DevReqServerIPv6Thread()");
