@@ -162,6 +162,7 @@ namespace DRADEVIO.OpenAPISDK.Common.Logging
 					{
 						//ここはログ書かないので置いといて下させ
 						Trace.WriteLine("File Write Error:" + exc.Message);
+						m_JobQueue.Dequeue();
 					}
 				}
 				//コードを実行することをしばらく禁じ、オブジェクトのロックを取得する。
