@@ -34,8 +34,7 @@ namespace DRADEVIO.OpenAPISDK.OpenSSLNET
                 m_Val_SSL_ERROR_WANT_WRITE = (long)cv.ConvertFromString("SSL_ERROR_WANT_WRITE");
                 m_Val_SSL_ERROR_WANT_X509_LOOKUP = (long)cv.ConvertFromString("SSL_ERROR_WANT_X509_LOOKUP");
                 m_Val_SSL_ERROR_SYSCALL = (long)cv.ConvertFromString("SSL_ERROR_SYSCALL");
-                // ZERO_RETURN is not read from the enum here and stays 0, which is the same as
-                // NONE.
+                m_Val_SSL_ERROR_ZERO_RETURN = (long)cv.ConvertFromString("SSL_ERROR_ZERO_RETURN");
                 m_Val_SSL_ERROR_WANT_CONNECT = (long)cv.ConvertFromString("SSL_ERROR_WANT_CONNECT");
             }
             else
