@@ -806,7 +806,7 @@ namespace DRADEVIO.OpenAPISDK.BaseLayer.AppRequest
 				string rdataAttach = null;
 				Stream sres = null;
 				//SOAPEnvelopBodyタグの検索を行う。
-				mime.Dettachments((string) soapResponseMessage.Clone(),rdataBin,out soapResponseMessageAfterDetachmentMessage, 
+				mime.Dettachments(soapResponseMessage,rdataBin,out soapResponseMessageAfterDetachmentMessage, 
 				                  out sres, out rdataAttach);
 
 				// ログ出力(装置からのレスポンスメッセージ)
@@ -866,7 +866,7 @@ namespace DRADEVIO.OpenAPISDK.BaseLayer.AppRequest
 						string soapErrResponseMessageAfterDetachmentMessage = null;
 						string rdataErrAttach = null;
 						Stream sErrres = null;
-						mime.Dettachments((string) soapErrResponseMessage.Clone(),rdataBinErr,out soapErrResponseMessageAfterDetachmentMessage,
+						mime.Dettachments(soapErrResponseMessage,rdataBinErr,out soapErrResponseMessageAfterDetachmentMessage,
 						                  out sErrres, out rdataErrAttach);
 						// ログ出力(装置からのレスポンスメッセージ InternalServerError)
 						if (m_Log != null) {

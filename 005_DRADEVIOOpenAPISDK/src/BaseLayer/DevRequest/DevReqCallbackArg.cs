@@ -100,7 +100,7 @@ namespace DRADEVIO.OpenAPISDK.BaseLayer.DevRequest
 					return null;
 				}
 
-				return (string)OpenAPIMessage.OuterXml.Clone();
+				return OpenAPIMessage.OuterXml;
 
 			}
 			set

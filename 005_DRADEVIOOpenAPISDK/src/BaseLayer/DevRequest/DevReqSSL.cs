@@ -38,8 +38,7 @@ namespace DRADEVIO.OpenAPISDK.BaseLayer.DevRequest
             if (null == socket)
             {
 	            // コンストラクタの引数チェック。Socketの値が不正
-                ArgumentNullException	ex = new ArgumentNullException("socket");
-	            throw ex;
+	            throw new ArgumentNullException("socket");
             }
 
             // 機器からの要求を受信するSocketを保存
@@ -48,16 +47,14 @@ namespace DRADEVIO.OpenAPISDK.BaseLayer.DevRequest
             if (null == certificateFilePath)
             {
 	            // コンストラクタの引数チェック。certificateFilePath値が不正
-                ArgumentNullException	ex = new ArgumentNullException("certificateFilePath");
-	            throw ex;
+	            throw new ArgumentNullException("certificateFilePath");
             }
             // The certificate path is checked once here; if the file is removed later, the error
             // shows up only at SSL setup.
             if (false == System.IO.File.Exists(certificateFilePath))
             {
 	            // コンストラクタの引数チェック。指定パスが存在しない。
-                System.IO.FileNotFoundException	ex1 = new System.IO.FileNotFoundException("Unable to find the specified file.", "certificateFilePath");
-	            throw ex1;
+	            throw new System.IO.FileNotFoundException("Unable to find the specified file.", "certificateFilePath");
             }
 
             m_CertificateFile = certificateFilePath;

@@ -210,7 +210,7 @@ namespace DRADEVIO.OpenAPISDK.BaseLayer.DevRequest {
 					// Parse is used only to validate the address, and the original string is
 					// stored. A null or badly formed string throws, gets wrapped in an
 					// SdkException, and leaves the old address in place.
-					IPAddress address = IPAddress.Parse(ipaddr);
+					IPAddress.Parse(ipaddr);
 					m_HostIpAddr = ipaddr;
 				}
 				catch (Exception e)
@@ -672,7 +672,7 @@ namespace DRADEVIO.OpenAPISDK.BaseLayer.DevRequest {
 			try
 			{
 				// Version Information Create
-				ExVersion exVersion = new ExVersion((short)101, (short)0, null);
+				ExVersion exVersion = new ExVersion(101, 0, null);
 				
 				// new object
 				AppRequest.AppRequest clt = new AppRequest.AppRequest("127.0.0.1", m_WlistenPort, false, "user", "usdk", exVersion);

@@ -26,7 +26,7 @@ namespace DRADEVIO.OpenAPISDK.Common.Logging
 			m_HostPort		= 0;
 			// With NoLog every level check below is false, so m_SDKWriter is never touched while
 			// it is null.
-			m_Level			= (LoggingAbstract.Level)LoggingAbstract.Level.NoLog;
+			m_Level			= LoggingAbstract.Level.NoLog;
 		}
 
         /// <summary>
@@ -48,8 +48,7 @@ namespace DRADEVIO.OpenAPISDK.Common.Logging
 		public Logger(string folderPath, int outputType, long maxSize) : this()
 		{
 			// Codes outside 1 to 8 turn logging off instead of throwing.
-			Level level = ConvertLevel(outputType);			
-			m_Level = level;
+			m_Level = ConvertLevel(outputType);
 
 			// The writer, and with it the log folder, is only created when something will be
 			// logged. All write paths are gated by a level check that NoLog fails, so they cannot

@@ -55,7 +55,7 @@ namespace DRADEVIO.OpenAPISDK.Common.Logging
 				}
 
 				// ファイルの最大サイズ
-				m_MaxSize = (Int64)(maxSize * 1024 * 1024);
+				m_MaxSize = maxSize * 1024 * 1024;
 
 			}
 			catch (Exception e)
