@@ -371,9 +371,9 @@ Public Class CSetIpSettingFiery
         End Get
         Set(ByVal value As Boolean)
             If value Then
-                m_BootProtocolEnable = &H2
+                m_BootProtocolEnable = BOOT_PROTOCOL_AUTO
             Else
-                m_BootProtocolEnable = 0
+                m_BootProtocolEnable = BOOT_PROTOCOL_MANUAL
             End If
         End Set
     End Property
@@ -553,9 +553,9 @@ Public Class CSetIpSettingNDL
         End Get
         Set(ByVal value As Boolean)
             If value Then
-                m_BootProtocolEnable = &H2
+                m_BootProtocolEnable = BOOT_PROTOCOL_AUTO
             Else
-                m_BootProtocolEnable = 0
+                m_BootProtocolEnable = BOOT_PROTOCOL_MANUAL
             End If
         End Set
     End Property
@@ -1077,9 +1077,9 @@ Public Class CSetIpSettingTss2
         End Get
         Set(ByVal value As Boolean)
             If value Then
-                m_BootProtocolEnable = &H2
+                m_BootProtocolEnable = BOOT_PROTOCOL_AUTO
             Else
-                m_BootProtocolEnable = 0
+                m_BootProtocolEnable = BOOT_PROTOCOL_MANUAL
             End If
         End Set
     End Property
