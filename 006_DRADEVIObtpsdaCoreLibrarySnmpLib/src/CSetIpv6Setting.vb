@@ -71,14 +71,14 @@ Public Class CSetIpv6Setting
     ''' <summary>
     ''' Reads default to "public"; the write community comes from the constructor.
     ''' </summary>
-    Private Const DEFAULT_WRITE_COMMUNITY_NAME_READ As String = "public"
-    Private Const DEFAULT_WRITE_COMMUNITY_NAME_WRITE As String = "private"
+    Private Const DEFAULT_COMMUNITY_NAME_READ As String = "public"
+    Private Const DEFAULT_COMMUNITY_NAME_WRITE As String = "private"
     Sub New(ByVal sourceIP As String, ByVal TargetSysOID As String, ByVal CommunityName As String)
         m_SourceIP = sourceIP
         m_TargetSysOID = TargetSysOID
         ' Only the write community is taken from the caller. The read community can be changed
         ' through ReadCommunityName.
-        m_ReadCommunityName = DEFAULT_WRITE_COMMUNITY_NAME_READ
+        m_ReadCommunityName = DEFAULT_COMMUNITY_NAME_READ
         m_WriteCommunityName = CommunityName
     End Sub
 

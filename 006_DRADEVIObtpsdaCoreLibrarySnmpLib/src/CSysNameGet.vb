@@ -186,7 +186,7 @@ Public Class CSysNameGet
             snmpManager.Timeout = 1
 
             ' The sysOID decides which device family's OIDs are requested.
-            oGetSysNameSetting = createSetRequest()
+            oGetSysNameSetting = createGetRequest()
             oGetSysNameSetting.SetRequest(m_SourceIP, snmpManager)
 
 
@@ -218,7 +218,7 @@ Public Class CSysNameGet
     End Function
 
 
-    Private Function createSetRequest() As IGetSysNameSetting
+    Private Function createGetRequest() As IGetSysNameSetting
 
         ' The first match wins: Fiery, then Tigris, then any OID under the prefix, then Tss2, with
         ' NDL as the fallback. An exception thrown here makes Execute return False.

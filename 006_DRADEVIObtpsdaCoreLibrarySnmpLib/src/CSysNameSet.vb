@@ -18,8 +18,8 @@ Public Class CSysNameSet
 
     Private m_Result As Boolean = False                'SetIPの結果
 
-    Private Const DEFAULT_WRITE_COMMUNITY_NAME_READ As String = "public"
-    Private Const DEFAULT_WRITE_COMMUNITY_NAME_WRITE As String = "private"
+    Private Const DEFAULT_COMMUNITY_NAME_READ As String = "public"
+    Private Const DEFAULT_COMMUNITY_NAME_WRITE As String = "private"
 
 
 
@@ -60,7 +60,7 @@ Public Class CSysNameSet
     Public Sub New(ByVal sourceIP As String, ByVal writeCommunityName As String, ByVal newSysName As String, ByVal newSysLocation As String)
         m_SourceIP = sourceIP
         m_WriteCommunityName = writeCommunityName
-        m_ReadCommunityName = DEFAULT_WRITE_COMMUNITY_NAME_READ
+        m_ReadCommunityName = DEFAULT_COMMUNITY_NAME_READ
         m_SetsysName = newSysName
         m_SetsysLocation = newSysLocation
     End Sub

@@ -25,8 +25,8 @@ Public Class CSetIpSetting
     Private oGetSysNameSetting As IGetSysNameSetting
     Private oSetIpSetting As ISetIpSetting
     Private m_Result As Boolean = False
-    Private Const DEFAULT_WRITE_COMMUNITY_NAME_READ As String = "public"
-    Private Const DEFAULT_WRITE_COMMUNITY_NAME_WRITE As String = "private"
+    Private Const DEFAULT_COMMUNITY_NAME_READ As String = "public"
+    Private Const DEFAULT_COMMUNITY_NAME_WRITE As String = "private"
     ''' <summary>
     ''' Holds the item sent last in the manual sequence, for reporting which item failed after
     ''' Execute returns False. Execute never clears it, so it can carry a value from an earlier
@@ -42,7 +42,7 @@ Public Class CSetIpSetting
         m_TargetSysOID = TargetSysOID
         ' Only the write community is taken from the caller; the read community starts as
         ' "public" until ReadCommunityName is set.
-        m_ReadCommunityName = DEFAULT_WRITE_COMMUNITY_NAME_READ
+        m_ReadCommunityName = DEFAULT_COMMUNITY_NAME_READ
         m_WriteCommunityName = CommunityName
     End Sub
 
@@ -474,7 +474,7 @@ Public Class CSetIpSettingNDL
     Private Const OID_KM_IPADDRESS As String = "1.3.6.1.4.1.2590.1.1.2.1.5.7.1.1.1.3"
     Private Const OID_KM_SUBNET As String = "1.3.6.1.4.1.2590.1.1.2.1.5.7.1.1.1.4"
     Private Const OID_KM_GATEWAY As String = "1.3.6.1.4.1.2590.1.1.2.1.5.7.1.1.1.5"
-    Private Const OID_KM_BOOT_PROTOCOL_ENABLE As String = "1.3.6.1.4.1.2590.1.1.2.1.5.7.1.1.1.6"
+    Private Const OID_KM_USE_BOOT_PROTOCOL As String = "1.3.6.1.4.1.2590.1.1.2.1.5.7.1.1.1.6"
 
     Private Const sIfIndex As String = ".1"
 
@@ -1000,7 +1000,7 @@ Public Class CSetIpSettingTss2
     Private Const OID_KM_IPADDRESS As String = "1.3.6.1.4.1.2590.1.1.2.1.5.7.1.1.1.3"
     Private Const OID_KM_SUBNET As String = "1.3.6.1.4.1.2590.1.1.2.1.5.7.1.1.1.4"
     Private Const OID_KM_GATEWAY As String = "1.3.6.1.4.1.2590.1.1.2.1.5.7.1.1.1.5"
-    Private Const OID_KM_BOOT_PROTOCOL_ENABLE As String = "1.3.6.1.4.1.2590.1.1.2.1.5.7.1.1.1.6"
+    Private Const OID_KM_USE_BOOT_PROTOCOL As String = "1.3.6.1.4.1.2590.1.1.2.1.5.7.1.1.1.6"
 
     Private Const sIfIndex As String = ".1"
 
