@@ -454,7 +454,7 @@ Public Class SettingDialog
     ''' </summary>
     ''' <remarks>
     ''' </remarks>
-    Private Sub FNetworkSetting_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+    Private Sub SettingDialog_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
 
         ' DeviceManagementInfo must be set before the form loads, because updateToGui reads it
         ' here.

@@ -15,7 +15,7 @@ Public NotInheritable Class PluginVersion
         InitializeComponent()
     End Sub
 
-    Private Sub VersionInfomation_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub PluginVersion_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
         Call UIUtility.CCommonUI.InitFormCommonUi(Me, ToolTip1)
         Call UIUtility.CCommonUI.InitLabel(New Control() {Me.lblVersionListHeader}, Nothing)
@@ -23,7 +23,7 @@ Public NotInheritable Class PluginVersion
         ' This must run before updateVersion, because rows take their Tag from m_VersionActionList
         ' as they are added. Reversed, no row would carry an action and Detail would stay
         ' disabled.
-        initOptionSettingActionMenu()
+        initVersionActionList()
         '空バージョン情報リストを生成
         Call updateVersion()
         updateEnableButton()
@@ -78,7 +78,7 @@ Public NotInheritable Class PluginVersion
 
     End Sub
 
-    Private Sub initOptionSettingActionMenu()
+    Private Sub initVersionActionList()
         Dim actList As List(Of loader.proxyclass.CAction)
         actList = MyApp.VersionInfoActionManifest
         For Each ac As loader.proxyclass.CAction In actList

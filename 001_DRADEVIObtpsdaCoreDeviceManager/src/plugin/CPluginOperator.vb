@@ -20,8 +20,8 @@ Public Class CPluginOperator
         AddHandler m_Action.OnDeviceAccess, AddressOf onDeviceAccess
     End Sub
 
-    Public Function InitAction(ByVal actionInfo As Bean, ByVal model As Bean) As Boolean
-        Return m_Action.Init(actionInfo, model)
+    Public Function InitAction(ByVal appContext As Bean, ByVal accessInfo As Bean) As Boolean
+        Return m_Action.Init(appContext, accessInfo)
     End Function
 
     Public Function ExecuteAction(ByVal owner As Form) As Boolean

@@ -81,11 +81,11 @@ Public Class GeneralOptionDialogPanel1
         Dim Value_interval As Object = reg.GetValue("interval")
         ' Matched by position to the combo items built in initInterValCombo, each 60 times the
         ' listed number: index 3 ("5") stores 300. Keep both lists in the same order.
-        Dim objs As Integer() = New Integer() {60, 120, 180, 300, 600}
+        Dim intervalSeconds As Integer() = New Integer() {60, 120, 180, 300, 600}
 
         reg.SetValue("docheck", UpdateDeviceListCheckBox.Checked)
         Dim selectedIndex As Integer = UpdateIntervalComboBox.SelectedIndex
-        reg.SetValue("interval", objs(selectedIndex))
+        reg.SetValue("interval", intervalSeconds(selectedIndex))
 
     End Sub
 

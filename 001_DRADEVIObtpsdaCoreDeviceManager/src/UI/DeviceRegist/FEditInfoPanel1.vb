@@ -168,15 +168,15 @@ Public Class FEditInfoPanel1
             target = dv.GetSnmpDevice(ip, False)
             If Me.Visible Then
                 ' The click handler already runs on the UI thread, so Invoke runs
-                ' updateHostAddress at once. SNMP failures are swallowed and leave the fields
+                ' updateSystemInfo at once. SNMP failures are swallowed and leave the fields
                 ' unchanged.
-                Me.Invoke(New updateDeviceStatusDelegate(AddressOf updateHostAddress), New Object() {target})
+                Me.Invoke(New updateDeviceStatusDelegate(AddressOf updateSystemInfo), New Object() {target})
             End If
         Catch ex As Exception
         End Try
     End Sub
 
-    Private Sub updateHostAddress(ByVal device As CSNMPDevice)
+    Private Sub updateSystemInfo(ByVal device As CSNMPDevice)
         If device Is Nothing Then
             Return
         End If

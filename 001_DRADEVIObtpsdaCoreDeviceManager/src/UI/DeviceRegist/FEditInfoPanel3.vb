@@ -16,7 +16,7 @@ Public Class FEditInfoPanel3
 
 #Region "event definition"
 
-    Private Sub FEditInfoPanel1_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub FEditInfoPanel3_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         CCommonUI.InitFormCommonUi(Me, ToolTip1)
         CCommonUI.InitLabel(New Label() {lblOpenApiPort, lblOpenApiPortSsl, _
                                lblUsername, lblPassword, lblPasswordConfirm}, _

@@ -9,7 +9,7 @@ Namespace UI.DeviceRegist
 Public Class FEditInfoPanel4
     Implements pluginInterface.IDeviceRegistPanel
 
-    Private Sub FEditInfoPanel1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub FEditInfoPanel4_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' 初期化
         Utility.UIUtility.CCommonUI.InitFormCommonUi(Me, ToolTip1)
         Utility.UIUtility.CCommonUI.InitLabel(New Windows.Forms.Control() {Me.lblTcpSocketPort, Me.lblTcpSocketPortSSL}, _

@@ -11,7 +11,7 @@ Public Class FEditInfoPanel5
     Public Sub New()
         InitializeComponent()
     End Sub
-    Private Sub FEditInfoPanel1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub FEditInfoPanel5_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' 初期化
         Utility.UIUtility.CCommonUI.InitFormCommonUi(Me, ToolTip1)
         Utility.UIUtility.CCommonUI.InitLabel(New Windows.Forms.Control() {Me.lblCommunity, Me.lblContext, Me.lblUser, Me.lblPort}, _

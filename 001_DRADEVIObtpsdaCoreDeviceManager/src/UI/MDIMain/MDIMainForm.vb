@@ -901,8 +901,8 @@ Partial Public Class MDIMainForm
                 LayoutMdi(MdiLayout.Cascade)
             End If
 
-            Dim actionInfoBean As Bean = MyApp.AppContext
-            Dim model As Bean 'プラグインへ渡すためのデータ
+            Dim appContext As Bean = MyApp.AppContext
+            Dim accessInfo As Bean 'プラグインへ渡すためのデータ
 
             For Each FPL As CPluginOperator In FPLs
                 ' The exit handler is attached before the operator is added to the running list
@@ -914,9 +914,9 @@ Partial Public Class MDIMainForm
                 MyApp.RunningOperationList.Add(FPL)
                 ' Each operator gets its own access-info bean. All operators share the same
                 ' AppContext as the action info.
-                model = MyApp.GetAccessInfoBean()
+                accessInfo = MyApp.GetAccessInfoBean()
                 '処理初期化してから実行中に入れる
-                If FPL.InitAction(actionInfoBean, model) = True Then
+                If FPL.InitAction(appContext, accessInfo) = True Then
                     ' The operator joins the shutdown list before ExecuteAction runs, so WndProc
                     ' already blocks suspend and shutdown while the action starts.
                     If Action.IsShutdownControlExecute = True Then

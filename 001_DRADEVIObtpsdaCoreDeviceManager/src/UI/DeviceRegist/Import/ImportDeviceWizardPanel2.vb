@@ -12,7 +12,7 @@ Public Class ImportDeviceWizardPanel2
     Private Delegate Sub updateDeviceStatusDelegate(ByVal info As DataContainer.BeanDefine.Bean, ByVal isSuccess As Boolean)
     Private m_SettingFileName As String = MyApp.AppContext.GetValueAsString("CoreDocumentFolder") + "\searchsetting.bin"
     Private m_AddressNameList() As String
-    Private Sub ImportDeviceWizardPanel1_Load(sender As Object, e As EventArgs) Handles Me.Load
+    Private Sub ImportDeviceWizardPanel2_Load(sender As Object, e As EventArgs) Handles Me.Load
         Utility.UIUtility.CCommonUI.InitFormCommonUi(Me, ToolTip1)
         Utility.UIUtility.CCommonUI.InitLabel(New Control() {lblDeviceList}, Nothing)
 

@@ -24,7 +24,7 @@ Public Class ImportDeviceWizardPanel2
         InitializeComponent()
     End Sub
 
-    Private Sub ImportDeviceWizardPanel1_Load(sender As Object, e As EventArgs) Handles Me.Load
+    Private Sub ImportDeviceWizardPanel2_Load(sender As Object, e As EventArgs) Handles Me.Load
 
         UIUtility.CCommonUI.InitFormCommonUi(Me, ToolTip1)
 
@@ -56,10 +56,10 @@ Public Class ImportDeviceWizardPanel2
         DeviceDataGridView.Columns.Add("ModelName", My.Resources.Resources.DEVICE_ITEMNAME_MODELNAME)
         ' Widths follow the column order above: Status 60, GroupName 100, RegistName 100,
         ' HostAddress 180, ModelName 180, 620 pixels in all.
-        Dim Clist() As Integer = {60, 100, 100, 180, 180}
+        Dim cellWidthList() As Integer = {60, 100, 100, 180, 180}
 
-        For i = 0 To Clist.Length - 1
-            DeviceDataGridView.Columns(i).Width = Clist(i)
+        For i = 0 To cellWidthList.Length - 1
+            DeviceDataGridView.Columns(i).Width = cellWidthList(i)
         Next
 
     End Sub
