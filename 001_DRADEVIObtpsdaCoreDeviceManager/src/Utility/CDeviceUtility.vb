@@ -69,16 +69,16 @@ Public Class CDeviceUtility
         If (sValue Is Nothing) Then
             Return False
         End If
-        If String.Empty.Equals(CStr(sValue)) Then
+        If String.Empty.Equals(sValue) Then
             Return False
         End If
         If (dValue Is Nothing) Then
             Return False
         End If
-        If String.Empty.Equals(CStr(dValue)) Then
+        If String.Empty.Equals(dValue) Then
             Return False
         End If
-        If CStr(sValue).Equals(CStr(dValue)) Then
+        If sValue.Equals(dValue) Then
             Return True
         End If
         Return False
