@@ -180,7 +180,6 @@ Public Class CGetSysNameSettingTougou
             ' Changes only bits 2 and 3 and keeps the rest: True turns 17 into 29, False turns
             ' 29 into 17.
             Dim setVal As Byte()
-            Dim setByte As Byte
             setVal = New Byte() {Convert.ToByte(Me.m_getBootProtocolEnable)}
             Dim ba As BitArray = New BitArray(setVal)
 
@@ -194,9 +193,7 @@ Public Class CGetSysNameSettingTougou
             'd) 各ビット値を配列に変換
             ba.CopyTo(setVal, 0)
             'e) Byte の値を取得
-            setByte = setVal(0)
-
-            Me.m_getBootProtocolEnable = setByte
+            Me.m_getBootProtocolEnable = setVal(0)
 
         End Set
     End Property

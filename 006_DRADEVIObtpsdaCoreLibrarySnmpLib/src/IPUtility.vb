@@ -107,8 +107,7 @@ Public Class IPUtility
                 fileds(index) = source(index * 2).ToString("X2") + source(index * 2 + 1).ToString("X2")
             Next
 
-            Dim ret As String = String.Join(":", fileds)
-            Return ret
+            Return String.Join(":", fileds)
         Catch ex As Exception
             'フォーマット错误
             Return String.Empty
@@ -123,8 +122,7 @@ Public Class IPUtility
             ' An IPv4 string parses too and returns 4 bytes, not 16. Invalid text or Nothing
             ' returns Nothing.
             Dim ipaddress As IPAddress = IPAddress.Parse(source)
-            Dim addressBytes() As Byte = ipaddress.GetAddressBytes()
-            Return addressBytes
+            Return ipaddress.GetAddressBytes()
         Catch ex As Exception
             Return Nothing
         End Try

@@ -131,9 +131,7 @@ Public Class CSetIpSetting
         Dim m_Snmpmgr As nsoftware.IPWorks.Snmpmgr = Nothing
         Try
             m_Snmpmgr = New nsoftware.IPWorks.Snmpmgr
-            Dim Configure As String
-            Configure = "ShareLocalPort=True"
-            m_Snmpmgr.Config(Configure)
+            m_Snmpmgr.Config("ShareLocalPort=True")
             m_Snmpmgr.RemoteHost = m_SourceIP
             m_Snmpmgr.RemotePort = m_Port
             m_Snmpmgr.Community = m_WriteCommunityName
@@ -263,9 +261,7 @@ Public Class CSetIpSetting
         End If
 
         For index As Integer = 1 To mgr.ObjCount
-            Dim ObjId As String
-            ObjId = mgr.ObjId(index)
-            Select Case (ObjId)
+            Select Case mgr.ObjId(index)
                 Case "1.3.6.1.2.1.1.2.0"
                     m_TargetSysOID = mgr.ObjValue(index)
             End Select

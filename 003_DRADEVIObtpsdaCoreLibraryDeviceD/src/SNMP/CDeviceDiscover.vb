@@ -81,12 +81,11 @@ Public Class CDeviceDiscover
             m_Sdk2Snmp.Port = m_CurrentSetting.Port
 
             searchStartPrint(nAddressList)
-            Dim nResult As Boolean
 
             If m_CurrentSetting.IsSnmpV3 Then
-                nResult = m_Sdk2Snmp.Broadcast(nAddressList, m_CurrentSetting.DiscoveryUserName, m_CurrentSetting.ContextName, nBroadcastResult)
+                m_Sdk2Snmp.Broadcast(nAddressList, m_CurrentSetting.DiscoveryUserName, m_CurrentSetting.ContextName, nBroadcastResult)
             Else
-                nResult = m_Sdk2Snmp.Broadcast(nAddressList, m_CurrentSetting.CommunityName, nBroadcastResult)
+                m_Sdk2Snmp.Broadcast(nAddressList, m_CurrentSetting.CommunityName, nBroadcastResult)
             End If
             ' The watcher polls on its own thread. When the broadcast stops it starts the next
             ' setting from that thread, so later status, device and end events arrive off the
