@@ -79,9 +79,7 @@ Public NotInheritable Class PluginVersion
     End Sub
 
     Private Sub initVersionActionList()
-        Dim actList As List(Of loader.proxyclass.CAction)
-        actList = MyApp.VersionInfoActionManifest
-        For Each ac As loader.proxyclass.CAction In actList
+        For Each ac As loader.proxyclass.CAction In MyApp.VersionInfoActionManifest
             m_VersionActionList(ac.pluginid) = ac
         Next
     End Sub

@@ -77,8 +77,6 @@ Public Class GeneralOptionDialogPanel1
 
     Private Sub updateGuiValueToReg()
         Dim reg As New Utility.CRegistry("onlinecheck")
-        Dim Value_docheck As Object = reg.GetValue("docheck")
-        Dim Value_interval As Object = reg.GetValue("interval")
         ' Matched by position to the combo items built in initInterValCombo, each 60 times the
         ' listed number: index 3 ("5") stores 300. Keep both lists in the same order.
         Dim intervalSeconds As Integer() = New Integer() {60, 120, 180, 300, 600}

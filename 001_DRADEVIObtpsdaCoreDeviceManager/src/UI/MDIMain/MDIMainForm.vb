@@ -205,10 +205,6 @@ Partial Public Class MDIMainForm
         ' launcher
         showLauncher()
 
-        Dim FM As proxyclass.CPluginManifest
-        For Each FM In MyApp.ManifestList
-        Next
-
         ' With no plugin manifests loaded, the access-limit and access-log menus have nothing to
         ' act on and are disabled.
         If MyApp.ManifestList.Count = 0 Then
@@ -567,8 +563,6 @@ Partial Public Class MDIMainForm
         If action Is Nothing Then
             Return
         End If
-
-        Dim mfp_range_utility As New plugin.utility.CMfpRangeUtility(action)
 
         ' PluginFolder is joined to icon with no separator added, so PluginFolder must already end
         ' with one.

@@ -31,8 +31,7 @@ Public Class ImportDeviceWizardPanel2
     'この画面に表示されているデバイスの数を設定するメソッド
     '-----------------------------------------------------------------------
     Private Sub updateCountLabel()
-        Dim message = My.Resources.COMMON_COUNTLABEL
-        lblCount.Text = String.Format(message, Me.DeviceDataGridView.Rows.Count)
+        lblCount.Text = String.Format(My.Resources.COMMON_COUNTLABEL, Me.DeviceDataGridView.Rows.Count)
     End Sub
 
     '-----------------------------------------------------------------------
@@ -56,8 +55,6 @@ Public Class ImportDeviceWizardPanel2
     'この画面のデータグリッドの初期化と表示データの設定
     '-----------------------------------------------------------------------
     Private Sub updateList()
-        Dim frame As IWizard = CType(Me.ParentForm, IWizard)
-
         Dim rowInfoList = New Object() {Nothing, Nothing, Nothing, Nothing, Nothing}
         Me.DeviceDataGridView.SuspendLayout()
         Me.DeviceDataGridView.Rows.Clear()

@@ -42,10 +42,8 @@ Public Class ImportDeviceWizardPanel2
 
 
     Private Sub updateCountLabel()
-        Dim label As String
-        label = My.Resources.Resources.COMMON_COUNTLABEL
         ' The count covers every listed row, whether online or not.
-        lblCount.Text = String.Format(label, DeviceDataGridView.Rows.Count)
+        lblCount.Text = String.Format(My.Resources.Resources.COMMON_COUNTLABEL, DeviceDataGridView.Rows.Count)
     End Sub
 
     Private Sub InitGrid()
@@ -67,7 +65,6 @@ Public Class ImportDeviceWizardPanel2
     Private Sub updateList()
         ' Five slots, indexes 0 to 4, one for each grid column.
         Dim newRowData(4) As Object
-        Dim wizard As IWizard = CType(Me.ParentForm, IWizard)
         Dim newIndex As Integer
         DeviceDataGridView.SuspendLayout()
         DeviceDataGridView.Rows.Clear()
