@@ -125,7 +125,7 @@ End Class
 End Namespace
 
 Namespace DRADEVIO.bt.psda.Core.DataContainer.DataArray
-    ''' <summary>Bean の並び。プラグイン (004) がこの名前空間を Imports するので、名前空間を置くための型。</summary>
+    ''' <summary>Bean の並び。プラグイン (TeldaDor) がこの名前空間を using するので、名前空間を置くための型。</summary>
     Friend Class BeanArray
         Inherits List(Of BeanDefine.Bean)
     End Class
