@@ -1,6 +1,6 @@
 ''' <summary>
-''' Recognises the Tigris device family by its sysOID. The shipped files name no Tigris sysOID; the prefix
-''' below is this project's choice (a subtree of the 18334 products that the Tougou test would otherwise take).
+''' Recognises the Tigris device family by its sysOID. No Tigris sysOID is known; the prefix below is an
+''' assumed subtree of the 18334 products that the Tougou test would otherwise take.
 ''' </summary>
 Public Class CDefineTigris
 
