@@ -29,9 +29,9 @@ namespace TeldaDor
 		}
 
 		/// <summary>
-		/// Reads the saved data and the default passwords at the start. The version-1 bin file
-		/// has no name or layout in the shipped code and every save goes to the registry
-		/// (SetFdDataToBinRegistryKey), so the start reads what was saved there.
+		/// Reads the saved data and the default passwords at the start. Every save goes to the
+		/// registry (SetFdDataToBinRegistryKey), so the start reads what was saved there; no bin
+		/// file is read.
 		/// </summary>
 		public void GetFdDataToBinFile()
 		{

@@ -1172,11 +1172,11 @@ namespace TeldaDor {
 					// Check, Update DevInfoList(RegDevName, IpAddress or DNS-Name)
 					bool bReguDev = false;
 					for (int i=0; i<fdInfo.DevInfoList.Count; i++) {
-						FdDevInfo dixList = (FdDevInfo)fdInfo.DevInfoList[i];
+						FdDevInfo regDevInfo = (FdDevInfo)fdInfo.DevInfoList[i];
 						// A device counts as registered when a non-null IP address or DNS name
 						// equals the one given. Two null values never match.
-						if (((dixList.IpAddress == fdDevInfo.IpAddress) && (dixList.IpAddress != null)) 
-							|| ((dixList.DnsName == fdDevInfo.DnsName) && (dixList.DnsName != null))) {
+						if (((regDevInfo.IpAddress == fdDevInfo.IpAddress) && (regDevInfo.IpAddress != null)) 
+							|| ((regDevInfo.DnsName == fdDevInfo.DnsName) && (regDevInfo.DnsName != null))) {
 							bReguDev = true;
 							break;
 						}
@@ -2346,7 +2346,6 @@ chkresult:
 		}
 		private void MenuItemRegDeviceClick(object sender, System.EventArgs e) {
 			try {
-				bool bns = false;
 				ArrayList copyDevInfoList = new ArrayList();
 				foreach (FdDevInfo fduf in fdInfo.DevInfoList) {
 					copyDevInfoList.Add(fduf.CopyTo());
@@ -2355,8 +2354,7 @@ chkresult:
 				// The dialog edits copies. The live list is replaced only on OK, so Cancel
 				// discards every change.
 				RegDeviceForm regDeviceForm = new RegDeviceForm(fdInfo, copyDevInfoList);
-				bns = (regDeviceForm.ShowDialog() == DialogResult.OK) ? true : false;
-				if (bns) {
+				if (regDeviceForm.ShowDialog() == DialogResult.OK) {
 					fdInfo.DevInfoList	= copyDevInfoList;
 					fdInfo.ClearRegDevInfoDEL();
 					fdInfo.DevInfoListToBinData();
@@ -2379,11 +2377,9 @@ chkresult:
 		}
 		private void MenuItemDefaultDevPswdClick(object sender, System.EventArgs e) {
 			try {
-				bool bns = false;
 				DefaultDevPswdForm defaultDevPswdForm = new DefaultDevPswdForm(fdInfo.DefaultInfo);
 
-				bns = (defaultDevPswdForm.ShowDialog() == DialogResult.OK) ? true : false;
-				if (bns) {
+				if (defaultDevPswdForm.ShowDialog() == DialogResult.OK) {
 					// The new default settings are kept and written to the registry only on OK.
 					fdInfo.DefaultInfo = defaultDevPswdForm.pFdDefaultInfo;
 					fdInfo.DefaultInfoToBinData();
@@ -3802,8 +3798,8 @@ chkresult:
 
 					string[] ss;
 					string modelInit = curInfo.ModelName;
-					string germsM = " ";
-					char[] germsC = germsM.ToCharArray();
+					string separator = " ";
+					char[] separators = separator.ToCharArray();
 					string[] model = null;
 					string m = null;
 
@@ -3811,7 +3807,7 @@ chkresult:
 						"[MainForm.SetMainFormTitle] Model Name : " + modelInit);
 					// Splits on single spaces. Double spaces leave empty words, and these are kept
 					// as extra spaces.
-					ss = modelInit.Split(germsC);	/// Model Name Cut off
+					ss = modelInit.Split(separators);	/// Model Name Cut off
 
 					foreach (string tss in ss) {
 						string trimc = tss.ToLower();
