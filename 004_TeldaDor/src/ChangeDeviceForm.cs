@@ -12,7 +12,7 @@ using System.Text;
 
 
 #if Restruction_Faz
-using ZenraRel;
+using KMFnt2Data;
 #else
 using DataContainer;
 using DataContainer.BinaryData;
