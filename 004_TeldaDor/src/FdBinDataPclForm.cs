@@ -16,7 +16,7 @@ namespace TeldaDor
         private int formID;
         private string fileName;
 
-        public FdBinDataPclForm() : this((string)null, (string)null, (string)null, 0, 0, (string)null){
+        public FdBinDataPclForm() : this(null, null, null, 0, 0, null){
         }
         public FdBinDataPclForm(string modelName, string ipAddress, string macAddress, int destination, int formID, string fileName){
             this.modelName = modelName;

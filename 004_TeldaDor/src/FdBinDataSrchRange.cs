@@ -10,7 +10,7 @@ namespace TeldaDor {
         private string sIpAddress;
         private string eIpAddress;
 
-        public FdBinDataSrchRange() : this((string)null, (string)null){
+        public FdBinDataSrchRange() : this(null, null){
         }
 
         public FdBinDataSrchRange(string sIpAddress, string eIpAddress){

@@ -160,7 +160,7 @@ namespace TeldaDor {
 		/// </summary>
 		public static MainForm.StartupMode startupMode = MainForm.StartupMode.AddDelete;
 
-		public static int DbgFlags = (int)(0);
+		public static int DbgFlags = 0;
 
 		public enum StartupMode : int 
 		{

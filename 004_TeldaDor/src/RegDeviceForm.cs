@@ -456,7 +456,7 @@ namespace TeldaDor
 					Trace.WriteLineIf(trcSwitch.TraceInfo, string.Format("[RegDeviceForm.AddRegListButtonClick] Add to list. (RegDevName : {0}, IpAddress : {1}, DnsName : {2})", 
 						regdevSf.fdDevInfo.RegDevName, regdevSf.fdDevInfo.IpAddress, regdevSf.fdDevInfo.DnsName));
 
-					arDevInfoList.Add(((FdDevInfo)regdevSf.fdDevInfo).CopyTo()); 
+					arDevInfoList.Add(regdevSf.fdDevInfo.CopyTo()); 
 				
 					InitializeAddDeviceList();
 				}
@@ -498,7 +498,7 @@ namespace TeldaDor
 		
 					if (intRet)
 					{
-						arDevInfoList[index]  = ((FdDevInfo)regdevSf.fdDevInfo).CopyTo();
+						arDevInfoList[index]  = regdevSf.fdDevInfo.CopyTo();
 					
 						InitializeAddDeviceList();
 					}

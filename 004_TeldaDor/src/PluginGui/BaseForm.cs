@@ -165,10 +165,10 @@ namespace TeldaDor.PluginGui
             string[] strVer = openAPIBean.GetValueAsString("OpenApiVersionList").Split(';');
             foreach (String strVal in strVer)
             {
-                string s = (string)strVal.ToString();
+                string s = strVal.ToString();
                 string[] strVal2 = s.Split('.');
-                int major = int.Parse((string)strVal2[0].ToString());    //メジャーバージョン
-                int minor = int.Parse((string)strVal2[1].ToString());    //マイナーバージョン
+                int major = int.Parse(strVal2[0].ToString());    //メジャーバージョン
+                int minor = int.Parse(strVal2[1].ToString());    //マイナーバージョン
 
                 tmpFdDevInfo.AddOpenApiVerInfoList(major, minor);
             }

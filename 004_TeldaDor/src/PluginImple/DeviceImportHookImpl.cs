@@ -151,7 +151,7 @@ namespace TeldaDor.PluginImple
 
             binDataHeader.GetBinDataHeader(bt);
 
-            offs = (int)binDataHeader.RegDevOffset;
+            offs = binDataHeader.RegDevOffset;
 
             fmuVersion = FdFileIO.GetStringFromByte(ref offs, bt);
 
@@ -164,7 +164,7 @@ namespace TeldaDor.PluginImple
                 regDevBinDataAList.Add(bd);
             }
 
-            offs = (int)binDataHeader.SearchOffset;
+            offs = binDataHeader.SearchOffset;
             int searchItemCnt = FdFileIO.GetInt32FromByte(ref offs, bt);
             searchSettingAList.Clear();
             for (int i = 0; i < searchItemCnt; i++)
@@ -174,7 +174,7 @@ namespace TeldaDor.PluginImple
                 searchSettingAList.Add(bd);
             }
 
-            offs = (int)binDataHeader.PclFormOffset;
+            offs = binDataHeader.PclFormOffset;
             int pclFormItemCnt = FdFileIO.GetInt32FromByte(ref offs, bt);
             pclFormBinDataAList.Clear();
             for (int i = 0; i < pclFormItemCnt; i++)
