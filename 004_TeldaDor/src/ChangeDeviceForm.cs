@@ -879,8 +879,6 @@ namespace TeldaDor
                 fdInfo.ClearRegDevInfoDEL();
                 fdInfo.DevInfoListToBinData();
                 fdInfo.BinData.SetFdDataToBinRegistryKey();
-
-                FdDevInfo curConDevInfo = fdInfo.GetCurConDevInfo();
             }
             catch (Exception exception)
             {

@@ -1976,8 +1976,6 @@ chkresult:
 					RetrieveDeviceButton.Enabled = false;
 				}
 
-				ListView.SelectedListViewItemCollection cDevice = DeleteFontFormRegDeviceListView.SelectedItems;
-
 				// **************************************
 				// Select All Font and Clear All(Font)
 				// **************************************
@@ -2598,9 +2596,8 @@ chkresult:
 		}
 		private void AddFontFormButtonClick(object sender, System.EventArgs e) {
 			try {
-				bool bn = false;
 				AddFontForm addFontForm = new AddFontForm(fdInfo);
-				bn = (addFontForm.ShowDialog() == DialogResult.OK) ? true : false;
+				addFontForm.ShowDialog();
 				addFontForm.Dispose();
 			}
 			catch (Exception ex) {
@@ -2609,9 +2606,8 @@ chkresult:
 		}
 		private void DeleteFontFormButtonClick(object sender, System.EventArgs e) {
 			try {
-				bool bn = false;
 				DeleteFontForm deleteFontForm = new DeleteFontForm(fdInfo);
-				bn = (deleteFontForm.ShowDialog() == DialogResult.OK) ? true : false;
+				deleteFontForm.ShowDialog();
 				deleteFontForm.Dispose();
 			}
 			catch (Exception ex) {

@@ -371,7 +371,6 @@ namespace TeldaDor
             try
             {
                 bool bResult = false;
-                String strIPAddressDNS = null;
                 String strIp = null;
                 String strDns = null;
                 //IPアドレス/DNS名の形式チェック

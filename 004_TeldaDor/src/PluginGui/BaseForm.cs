@@ -221,8 +221,6 @@ namespace TeldaDor.PluginGui
         /// <returns>成功(true)/失敗(false)</returns>
         private bool showAdminPassSettingForm(FdDevInfo fdDevInfo)
         {
-            FdDataMgr.E_ATTRIBUTE devType = (FdDataMgr.E_ATTRIBUTE)fdDevInfo.Attribute;
-
             // The dialog starts from fdDevInfo's password, but the device name, model and address
             // it shows come from fdInfo.GetCurConDevInfo().
             PasswordSettingForm PSForm
@@ -336,7 +334,6 @@ namespace TeldaDor.PluginGui
                     {
                         iLoginCount++;
 
-                        FdDataMgr.E_ATTRIBUTE devType = (FdDataMgr.E_ATTRIBUTE)fdDevInfo.Attribute;
                         OpenAPIPasswordForm PWForm
                                  // GUIｸﾞﾙｰﾌﾟ名対応            
                     = new OpenAPIPasswordForm(sName, sPwd, fdDevInfo.OpenApiPortNum, true,
