@@ -717,7 +717,7 @@ namespace TeldaDor{
 						// below closes it with EndDeviceAccess, with either Success or OtherError.
 						StartDeviceAccess();
 						// スレッドの開始
-						OpenAPISDKIFForm openAPISDKIFForm = new OpenAPISDKIFForm(fdInfo,1);
+						OpenAPISDKIFForm openAPISDKIFForm = new OpenAPISDKIFForm(fdInfo,FdSDKIF.eOpenAPISDKIFKind.AddFonts);
 						dialogResult = openAPISDKIFForm.ShowDialog();
 						openAPISDKIFForm.Dispose();
 					}

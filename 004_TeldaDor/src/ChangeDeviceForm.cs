@@ -499,7 +499,7 @@ namespace TeldaDor
                 }
                 else
                 {
-                    OpenAPISDKIFForm f = new OpenAPISDKIFForm(fdInfo, 3u);
+                    OpenAPISDKIFForm f = new OpenAPISDKIFForm(fdInfo, FdSDKIF.eOpenAPISDKIFKind.Search);
                     retVal = f.ShowDialog();
                     f.Dispose();
                 }
@@ -734,7 +734,7 @@ namespace TeldaDor
                         devInfo.Attribute |= 2u;
 
                         {
-                            OpenAPISDKIFForm f = new OpenAPISDKIFForm(fdInfo, 8u);
+                            OpenAPISDKIFForm f = new OpenAPISDKIFForm(fdInfo, FdSDKIF.eOpenAPISDKIFKind.GetRegInfo);
                             f.Show();
                             f.Update();
 
@@ -797,7 +797,7 @@ namespace TeldaDor
                                         // 受け側の処理が間に合わず、ネットワークからの帰りを示すスレッドが落ちてしまうので
                                         // スレッドを作らないようにする。
                                         OpenAPISDKIFForm openApiForm
-                                                    = new OpenAPISDKIFForm(fdInfo, 4u);
+                                                    = new OpenAPISDKIFForm(fdInfo, FdSDKIF.eOpenAPISDKIFKind.GetFonts);
                                         result = openApiForm.ShowDialog();
                                         openApiForm.Dispose();
                                     }

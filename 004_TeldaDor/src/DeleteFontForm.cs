@@ -461,9 +461,8 @@ namespace TeldaDor
 							else
 							{
 								StartDeviceAccess();
-								// Mode 2 is passed unchanged to OpenAPISDKIFForm, which performs
-								// the actual deletion.
-								OpenAPISDKIFForm scsf = new OpenAPISDKIFForm(fdInfo,2);
+								// OpenAPISDKIFForm performs the actual deletion.
+								OpenAPISDKIFForm scsf = new OpenAPISDKIFForm(fdInfo,FdSDKIF.eOpenAPISDKIFKind.DeleteFonts);
 								dResult = scsf.ShowDialog();
 								scsf.Dispose();
 							}

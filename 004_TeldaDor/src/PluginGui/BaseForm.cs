@@ -190,7 +190,7 @@ namespace TeldaDor.PluginGui
         protected void InitializeSDK()
         {
              OpenAPISDKIFForm sdkifForm
-                = new OpenAPISDKIFForm(fdInfo,7);
+                = new OpenAPISDKIFForm(fdInfo,FdSDKIF.eOpenAPISDKIFKind.InitLocaleData);
             // Update paints the splash before Initialize blocks the UI thread; without it the
             // window would show unpainted.
             sdkifForm.Show();
@@ -292,11 +292,11 @@ namespace TeldaDor.PluginGui
                 {
                     if (bTestflg == false)
                     {
-                        sdkForm = new OpenAPISDKIFForm(fdInfo, 8);    // Open接続中モードで表示
+                        sdkForm = new OpenAPISDKIFForm(fdInfo, FdSDKIF.eOpenAPISDKIFKind.GetRegInfo);    // Open接続中モードで表示
                     }
                     else
                     {
-                        sdkForm = new OpenAPISDKIFForm(fdDevInfo, 8); // Open接続中モードで表示
+                        sdkForm = new OpenAPISDKIFForm(fdDevInfo, FdSDKIF.eOpenAPISDKIFKind.GetRegInfo); // Open接続中モードで表示
                     }
 
                     sdkForm.Show();
@@ -456,12 +456,12 @@ namespace TeldaDor.PluginGui
                     if (bTestflg == false)
                     {
                         sdkForm
-                            = new OpenAPISDKIFForm(fdInfo, 8);    // Open接続中モードで表示
+                            = new OpenAPISDKIFForm(fdInfo, FdSDKIF.eOpenAPISDKIFKind.GetRegInfo);    // Open接続中モードで表示
                     }
                     else
                     {
                         sdkForm
-                            = new OpenAPISDKIFForm(fdDevInfo, 8); // Open接続中モードで表示
+                            = new OpenAPISDKIFForm(fdDevInfo, FdSDKIF.eOpenAPISDKIFKind.GetRegInfo); // Open接続中モードで表示
                     }
                     sdkForm.Show();
                     sdkForm.Update();            // ロゴ画面描画
@@ -611,12 +611,12 @@ namespace TeldaDor.PluginGui
                     if (bTestflg == false)
                     {
                         sdkForm
-                            = new OpenAPISDKIFForm(fdInfo, 8);    // Open接続中モードで表示
+                            = new OpenAPISDKIFForm(fdInfo, FdSDKIF.eOpenAPISDKIFKind.GetRegInfo);    // Open接続中モードで表示
                     }
                     else
                     {
                         sdkForm
-                            = new OpenAPISDKIFForm(fdDevInfo, 8); // Open接続中モードで表示
+                            = new OpenAPISDKIFForm(fdDevInfo, FdSDKIF.eOpenAPISDKIFKind.GetRegInfo); // Open接続中モードで表示
                     }
                     sdkForm.Show();
                     sdkForm.Update();            // ロゴ画面描画

@@ -823,7 +823,7 @@ namespace TeldaDor.PluginGui
 							}
 							else
 							{
-                                OpenAPISDKIFForm from = new OpenAPISDKIFForm(fdInfo, 10u);
+                                OpenAPISDKIFForm from = new OpenAPISDKIFForm(fdInfo, FdSDKIF.eOpenAPISDKIFKind.AddFontsCollectively);
                                 from.ErrorJobEvent += new OpenAPISDKIFForm.ErrorJobToDeviceDelegete(
                                     this.errorJobToDeivceHandler);
 								result = from.ShowDialog();

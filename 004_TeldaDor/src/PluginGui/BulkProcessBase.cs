@@ -127,7 +127,7 @@ namespace TeldaDor.PluginGui
                 // Bit 2 stays set while confirmation is in progress and is cleared only on the
                 // success path, so a failed device keeps it.
                 fdDevInfo.Attribute |= 2u;
-                OpenAPISDKIFForm execForm = new OpenAPISDKIFForm(fdInfo, 8u);
+                OpenAPISDKIFForm execForm = new OpenAPISDKIFForm(fdInfo, FdSDKIF.eOpenAPISDKIFKind.GetRegInfo);
                 execForm.Show();
                 execForm.Update();
 
@@ -162,7 +162,7 @@ namespace TeldaDor.PluginGui
                     else
                     {
                         // ここに来るのは非同期通信中フォーム起動失敗時のみのため、ここでの非同期通信中フォーム表示が失敗することは無い。
-                        OpenAPISDKIFForm asyncForm = new OpenAPISDKIFForm(fdInfo, 9u);
+                        OpenAPISDKIFForm asyncForm = new OpenAPISDKIFForm(fdInfo, FdSDKIF.eOpenAPISDKIFKind.CheckDevSettings);
                         ret = asyncForm.ShowDialog();
                         asyncForm.Dispose();
                     }
