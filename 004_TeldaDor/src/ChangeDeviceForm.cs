@@ -388,10 +388,10 @@ namespace TeldaDor
                     for (int i = 0; i < fdInfo.DevInfoList.Count; i++)
                     {
                         FdDevInfo devInfo = (FdDevInfo)fdInfo.DevInfoList[i];
-                        if (((devInfo.Attribute & 1u) != 0) ||
-                            ((devInfo.Attribute & 8u) != 0))
+                        if (((devInfo.Attribute & (uint)FdDevInfo.eAttribute.laNew) != 0) ||
+                            ((devInfo.Attribute & (uint)FdDevInfo.eAttribute.laExist) != 0))
                         {
-                            if ((devInfo.Attribute & 16u) == 0)
+                            if ((devInfo.Attribute & (uint)FdDevInfo.eAttribute.laDelete) == 0)
                             {
                                 ListViewItem listViewItem = new ListViewItem();
 

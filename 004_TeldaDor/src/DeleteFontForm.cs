@@ -482,7 +482,7 @@ namespace TeldaDor
 								//--------------------------------------------------
 								Trace.WriteLineIf(trcSwitch.TraceWarning, "[DeleteFontForm.DeleteFontButtonClick] Cancel to delete font/form.");
 								/// Error
-								EndDeviceAccess(3, "", "");
+								EndDeviceAccess(FdEndType.OtherError);
 								// Deleting flags are cleared on every exit path (failure, success
 								// or a declined confirm) so that no stale marks reach the next
 								// run.
@@ -495,7 +495,7 @@ namespace TeldaDor
 								//--------------------------------------------------
 								Trace.WriteLineIf(trcSwitch.TraceInfo, "[DeleteFontForm.DeleteFontButtonClick] Success to delete font/form.");
 								fdInfo.ClearDeletingFont(); //削除対象のフォントのフラグを戻す
-								EndDeviceAccess(0, "", "");
+								EndDeviceAccess(FdEndType.Success);
 								// Setting DialogResult closes this modal form only after a
 								// successful delete; on cancel or failure the form stays open.
 								DialogResult = DialogResult.OK;

@@ -65,7 +65,7 @@ namespace TeldaDor
 	}
 
 	/// <summary>
-	/// デバイスアクセスの終了種別 (DeleteFontForm passes 0 and 3)
+	/// デバイスアクセスの終了種別
 	/// </summary>
 	public enum FdEndType
 	{

@@ -1680,10 +1680,10 @@ chkresult:
 				for (int i=0; i<fdInfo.DevInfoList.Count; i++) {
 					FdDevInfo dev = (FdDevInfo)fdInfo.DevInfoList[i];
 					// A device is listed when bit 1 or bit 8 is set, unless bit 16 is also set.
-					if ((dev.Attribute & 1u) != 0
-						|| (dev.Attribute & 8u) != 0) {
+					if ((dev.Attribute & (uint)FdDevInfo.eAttribute.laNew) != 0
+						|| (dev.Attribute & (uint)FdDevInfo.eAttribute.laExist) != 0) {
 
-						if ((dev.Attribute & 16u) == 0) {
+						if ((dev.Attribute & (uint)FdDevInfo.eAttribute.laDelete) == 0) {
 							ListViewItem lvi = new ListViewItem();
 							lvi = AddFontFormRegDeviceListView.Items.Add(dev.RegDevName);
 
@@ -1878,10 +1878,10 @@ chkresult:
 
 				for (int i=0; i<fdInfo.DevInfoList.Count; i++) {
 					FdDevInfo dev = (FdDevInfo)fdInfo.DevInfoList[i];
-					if ((dev.Attribute & 1u) != 0
-						|| (dev.Attribute & 8u) != 0) {
+					if ((dev.Attribute & (uint)FdDevInfo.eAttribute.laNew) != 0
+						|| (dev.Attribute & (uint)FdDevInfo.eAttribute.laExist) != 0) {
 
-						if ((dev.Attribute & 16u) == 0) {
+						if ((dev.Attribute & (uint)FdDevInfo.eAttribute.laDelete) == 0) {
 							ListViewItem lvi = new ListViewItem();
 							lvi = DeleteFontFormRegDeviceListView.Items.Add(dev.RegDevName);
 
@@ -3384,7 +3384,7 @@ chkresult:
 					// entry is made and appended.
 					if ( (testdDev == null) 
 						|| 
-						((testdDev.Attribute & 16u) != 0) 
+						((testdDev.Attribute & (uint)FdDevInfo.eAttribute.laDelete) != 0) 
 						) 
 					{
 						FdDevInfo fdinfo = new FdDevInfo();

@@ -681,7 +681,7 @@ namespace TeldaDor.PluginGui
 				{
 					// Clears bit 256 on every device before the loop so that only devices
 					// confirmed this run carry it into the confirm and send steps.
-					fdDevInfo.Attribute &= ~256u;
+					fdDevInfo.Attribute &= ~((uint)DevInfoAttribute.LoginSuccess);
 				}
 
 				// 解体登録追加フォント管理へセット
@@ -734,8 +734,8 @@ namespace TeldaDor.PluginGui
 					if (ret == 1)
 					{	
 						//　選択
-						((FdDevInfo)this.fdInfo.DevInfoList[index]).Attribute |= 256u;
-                        ((FdDevInfo)this.fdInfo.DevInfoList[index]).Attribute |= 128u;
+						((FdDevInfo)this.fdInfo.DevInfoList[index]).Attribute |= (uint)DevInfoAttribute.LoginSuccess;
+                        ((FdDevInfo)this.fdInfo.DevInfoList[index]).Attribute |= (uint)DevInfoAttribute.FontRetrievedSuccess;
 
                         //　少なくとも今回解体登録する機器が１つはあることをセットし、
                         //　ループ後の確認ウィンドウに進む
@@ -744,7 +744,7 @@ namespace TeldaDor.PluginGui
 					else if (ret == 0)
 					{	
 						//　未選択
-						((FdDevInfo)this.fdInfo.DevInfoList[index]).Attribute &= ~256u;
+						((FdDevInfo)this.fdInfo.DevInfoList[index]).Attribute &= ~((uint)DevInfoAttribute.LoginSuccess);
 						EndDeviceAccess(fdDev, 1, "", "");
 						fdAddDevInfos.Remove(fdDev);
 					}
@@ -790,7 +790,7 @@ namespace TeldaDor.PluginGui
 						// loop above (bit 256); Selected is set for the send and cleared again
 						// after each device.
 						if (((fdDev.Attribute & FdFlags.Selected) != 0) ||
-							((fdDev.Attribute & 256u) != 0))	
+							((fdDev.Attribute & (uint)DevInfoAttribute.LoginSuccess) != 0))	
 							//　全選択デバイスを解体登録対象にするか、注意を促してもデバイス情報が変わらずにOKを促したデバイス
 						{
 							fdDev.Attribute |= FdFlags.Selected;

@@ -52,7 +52,7 @@ namespace TeldaDor.PluginGui
                 devInfo = CreateDeviceInfo(bean);
                 // Bit 1 is set on every device built from the beans. An empty bean list gives an
                 // empty list.
-                devInfo.Attribute |= 1u;
+                devInfo.Attribute |= (uint)DevInfoAttribute.TemporaryAdd;
                 devInfoList.Add(devInfo);
             }
             return devInfoList;
@@ -122,11 +122,11 @@ namespace TeldaDor.PluginGui
             bool isFailed = false;
             // Devices with attribute bit 128 skip the whole login sequence, so nothing fails and
             // the method returns 1 without touching the device.
-            if ((fdDevInfo.Attribute & 128u) == 0)
+            if ((fdDevInfo.Attribute & (uint)DevInfoAttribute.FontRetrievedSuccess) == 0)
             {
                 // Bit 2 stays set while confirmation is in progress and is cleared only on the
                 // success path, so a failed device keeps it.
-                fdDevInfo.Attribute |= 2u;
+                fdDevInfo.Attribute |= (uint)DevInfoAttribute.FontRetrieving;
                 OpenAPISDKIFForm execForm = new OpenAPISDKIFForm(fdInfo, FdSDKIF.eOpenAPISDKIFKind.GetRegInfo);
                 execForm.Show();
                 execForm.Update();
@@ -200,7 +200,7 @@ namespace TeldaDor.PluginGui
                         // is written to the registry key, so the deletions are not saved.
                         fdInfo.ClearRegDevInfoDEL();
                         fdInfo.BinData.SetFdDataToBinRegistryKey();
-                        fdDevInfo.Attribute &= ~2u;
+                        fdDevInfo.Attribute &= ~((uint)DevInfoAttribute.FontRetrieving);
                     }
                 }
             }
