@@ -216,6 +216,11 @@ Public Class SettingDialog
                 CMessageBox.ShowError(My.Resources.NETWORKSETTING_FAILS)
             End If
         Catch ex As Exception
+            If (Not ret) Then
+                m_ModifySysName = False
+                m_ModifyNetwork = False
+                CMessageBox.ShowError(My.Resources.NETWORKSETTING_FAILS)
+            End If
         Finally
             ' After a successful network change, Apply stays disabled, and after any success the
             ' settings group stays locked. Failure or an exception re-enables both.
