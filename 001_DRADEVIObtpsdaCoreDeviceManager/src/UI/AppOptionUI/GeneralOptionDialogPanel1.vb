@@ -119,7 +119,7 @@ Public Class GeneralOptionDialogPanel1
             If str_value.Length = 0 Then Return 0
             Dim value As Integer = 0
             If Integer.TryParse(str_value, value) Then
-                If value > 0 AndAlso value <= 60 Then
+                If value <= 60 Then
                     Return 0
                 ElseIf value <= 120 Then
                     Return 1
