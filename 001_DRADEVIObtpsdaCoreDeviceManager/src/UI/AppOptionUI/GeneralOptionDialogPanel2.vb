@@ -70,6 +70,7 @@ Public Class GeneralOptionDialogPanel2
                 chkPasswordLock_Acs.Checked = False
                 AddHandler chkPasswordLock_Acs.CheckedChanged, AddressOf chkPasswordLock_Acs_CheckedChanged
             End If
+            dlg.Dispose()
         Else
             Dim dlg As New FProtect
             If dlg.ShowDialog(Me) = DialogResult.OK Then
@@ -79,7 +80,7 @@ Public Class GeneralOptionDialogPanel2
                 chkPasswordLock_Acs.Checked = True
                 AddHandler chkPasswordLock_Acs.CheckedChanged, AddressOf chkPasswordLock_Acs_CheckedChanged
             End If
-
+            dlg.Dispose()
         End If
     End Sub
 
@@ -87,11 +88,13 @@ Public Class GeneralOptionDialogPanel2
         Dim dlg As New FChangeTimeout
         ' Refresh so the label shows the new timeout.
         If dlg.ShowDialog(Me) = DialogResult.OK Then myUpdateUI()
+        dlg.Dispose()
     End Sub
 
     Private Sub bnChangePassword_Click(ByVal sender As Object, ByVal e As EventArgs) Handles bnChangePassword.Click
         Dim dlg As New FChangePassword
         If dlg.ShowDialog(Me) = DialogResult.OK Then myUpdateUI()
+        dlg.Dispose()
     End Sub
 
 #Region "Sub Form Events"
