@@ -14,7 +14,7 @@ Public Class CExportWizard
         End If
         m_RegisteredDeviceList = MainModule.MyApp.DeviceList
 
-        Dim exportWizard = New ExportDeviceWizard
+        Using exportWizard = New ExportDeviceWizard
         exportWizard.RegisteredDeviceList = m_RegisteredDeviceList
         exportWizard.Filename = strFileName
         If exportWizard.ShowDialog() = DialogResult.OK Then
@@ -28,6 +28,7 @@ Public Class CExportWizard
             End If
             MessageBox.Show(My.Resources.EXPORT_MESSAGE_COMPLETE, Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Information)
         End If
+        End Using
 
     End Sub
 
