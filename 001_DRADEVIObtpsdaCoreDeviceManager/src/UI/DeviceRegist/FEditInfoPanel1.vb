@@ -285,7 +285,10 @@ Public Class FEditInfoPanel1
                     Return
                 End If
                 ''If the address not changed
-                CHostAddressCheck.UpdateHostAddress(dvInfo, ip)
+                If Not CHostAddressCheck.UpdateHostAddress(dvInfo, ip) Then
+                    e.Result = Nothing
+                    Return
+                End If
                 If BackgroundWorker1.CancellationPending Then
                     e.Cancel = True
                     Return
@@ -313,7 +316,11 @@ Public Class FEditInfoPanel1
         End If
         Try
             'call UI updata api;
-            Me.Invoke(New showAppendFormDelegate(AddressOf showAppendForm), New Object() {e.Result})
+            If e.Error IsNot Nothing Then
+                Me.Invoke(New showAppendFormDelegate(AddressOf showAppendForm), New Object() {Nothing})
+            Else
+                Me.Invoke(New showAppendFormDelegate(AddressOf showAppendForm), New Object() {e.Result})
+            End If
         Catch ex As Exception
         Finally
             If progressForm IsNot Nothing Then
