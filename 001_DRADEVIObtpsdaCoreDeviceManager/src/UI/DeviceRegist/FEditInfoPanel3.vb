@@ -53,6 +53,7 @@ Public Class FEditInfoPanel3
         If m_IsLocalFile Then '機器管理アプリからマスタファイルの読み込みを行う場合はコントロールを無効にする
             Me.Enabled = False
         Else
+            Me.Enabled = True
             txtOpenApiPort.Text = m_OpenApi.GetValueAsString("OpenApiPort")
             txtOpenApiSslPort.Text = m_OpenApi.GetValueAsString("OpenApiSslPort")
             'open apiの装置のパスワード保持が有効である

@@ -32,6 +32,7 @@ Public Class FEditInfoPanel4
         If (m_IsLocalFile) Then
             Me.Enabled = False
         Else
+            Me.Enabled = True
             Me.txtTcpSocketPort.Text = m_EditInfo.GetValueAsString("TcpSocketPort")
             Me.txtTcpSocketSslPort.Text = m_EditInfo.GetValueAsString("TcpSocketSslPort")
         End If
