@@ -95,6 +95,20 @@ Partial Public Class ImportDeviceWizard
     End Sub
 
     ''' <summary>
+    ''' 表示されていないパネルの破棄
+    ''' </summary>
+    Private Sub ImportDeviceWizard_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
+        If m_PanelList Is Nothing Then
+            Return
+        End If
+        For Each panel As UserControl In m_PanelList
+            If Not panel.IsDisposed Then
+                panel.Dispose()
+            End If
+        Next
+    End Sub
+
+    ''' <summary>
     '''フォームロード処理
     ''' </summary>
     Private Sub ImportDeviceWizard_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
