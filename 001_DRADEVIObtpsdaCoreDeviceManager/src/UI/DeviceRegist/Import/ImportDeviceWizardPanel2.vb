@@ -191,6 +191,7 @@ Public Class ImportDeviceWizardPanel2
             For Each info As DataContainer.BeanDefine.Bean In list
                 dev = Nothing
                 Dim isSuccess As Boolean
+                Try
                 ' Each device is probed with its own SNMP settings.
                 beansnmp = info.GetValueAsBean("SNMP").Copy()
                 snmp.SnmpSetting = Utility.DataConvert.CSnmpDeviceConverter.SnmpBeanToSnmpSetting(beansnmp)
@@ -239,6 +240,9 @@ Public Class ImportDeviceWizardPanel2
 
                     Utility.ComControl.CGetOpenApiVersion.GetOpenApiVersion(info)
                 End If
+                Catch
+                    isSuccess = False
+                End Try
                 ' Status updates reach the grid only while this panel is visible. Invoke runs
                 ' updateDeviceStatus on the UI thread and blocks this worker until it returns, so
                 ' rows are updated in list order.
