@@ -47,10 +47,12 @@ Namespace UI.DeviceRegist.ImportFromPlugin
 
             ' Only Cancel is checked; any other dialog result goes on to the import.
             If wizard.ShowDialog(parent) = DialogResult.Cancel Then
+                wizard.Dispose()
                 Return False
             End If
 
             Dim importDeviceList As List(Of Bean) = wizard.ImportedDeviceList
+            wizard.Dispose()
 
             ' The plugin is told of the selection before the loop below overwrites each device's
             ' Key.

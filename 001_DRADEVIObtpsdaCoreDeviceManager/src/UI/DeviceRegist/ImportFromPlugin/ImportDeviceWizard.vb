@@ -91,6 +91,14 @@ Public Class ImportDeviceWizard
         End If
     End Sub
 
+    Private Sub ImportDeviceWizard_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Disposed
+        'パネルを破棄する（表示中でないパネルはフォームと共に破棄されないため）
+        If m_PanelList Is Nothing Then Return
+        For Each p As UserControl In m_PanelList
+            p.Dispose()
+        Next
+    End Sub
+
     Private Sub ImportDeviceWizard_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         '初期化処理
         CCommonUI.InitFormCommonUi(Me, Me.ToolTip1)
