@@ -191,7 +191,8 @@ Public Class ImportDeviceWizardPanel2
             GetOnlineStatusTool.SnmpSettingList = DataConvert.CSnmpDeviceConverter.DiscoverSettingListToSdkSettingList(m_SnmpSettingManager.SettingList)
             Dim importList As List(Of Bean) = CType(e.Argument, System.Collections.Generic.List(Of DRADEVIO.bt.psda.Core.DataContainer.BeanDefine.Bean))
             For Each item As Bean In importList
-
+                Dim deviceIsOnline As Boolean = False
+                Try
                 Dim snmpBean As Bean
                 snmpBean = item.GetValueAsBean("SNMP").Copy()
 
@@ -204,7 +205,6 @@ Public Class ImportDeviceWizardPanel2
 
                 GetOnlineStatusTool.SnmpSetting = DataConvert.CSnmpDeviceConverter.SnmpBeanToSnmpSetting(snmpBean)
                 newSNMP = GetOnlineStatusTool.GetSnmpDevice(Convert.ToString(item.GetValue("HostAddress")), False)
-                Dim deviceIsOnline As Boolean
                 ' No reply, or a reply without SysOID, counts as offline.
                 If (newSNMP Is Nothing) OrElse (newSNMP.SysOID Is Nothing) Then
                     'デバイスがオフライン
@@ -219,6 +219,9 @@ Public Class ImportDeviceWizardPanel2
 
                     ComControl.CGetOpenApiVersion.GetOpenApiVersion(item)
                 End If
+                Catch ex As Exception
+                    deviceIsOnline = False
+                End Try
                 If Me.Visible Then
                     ' Invoke runs updateDeviceStatus on the UI thread and waits for it to finish.
                     ' While the panel is hidden, no row is updated.
@@ -226,6 +229,7 @@ Public Class ImportDeviceWizardPanel2
                 End If
             Next
         Catch ex As Exception
+            Throw
         End Try
     End Sub
     Private Sub updateDeviceStatus(ByVal info As Bean, ByVal isSuccess As Boolean)
