@@ -30,6 +30,7 @@ Public NotInheritable Class VersionInfomation
         versionInfoChild.StartPosition = FormStartPosition.Manual
         versionInfoChild.Location = New Point(Me.Left + 15, Me.Top + 15)
         Call versionInfoChild.ShowDialog(Me)
+        versionInfoChild.Dispose()
     End Sub
 End Class
 End Namespace
