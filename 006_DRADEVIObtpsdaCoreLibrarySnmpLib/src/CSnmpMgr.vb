@@ -81,6 +81,7 @@ Public Class CSnmpMgr
                 m_Snmpmgr.ObjType(1) = SnmpmgrObjTypes.snmptypeOctetString
 
         End Select
+        AddHandler m_Snmpmgr.OnResponse, AddressOf m_Snmpmgr_OnSetipResponse
         m_Snmpmgr.SendSetRequest()
     End Sub
 
@@ -89,7 +90,13 @@ Public Class CSnmpMgr
         RemoveHandler snmp.OnResponse, AddressOf m_Snmpmgr_OnSetipResponse
         snmp.Interrupt()
         snmp.Dispose()
+        RecreateSnmpmgr()
         RaiseEvent OnAutoIpSetSuccess(Me, e.SourceAddress)
+    End Sub
+
+    Private Sub RecreateSnmpmgr()
+        m_Snmpmgr = New nsoftware.IPWorks.Snmpmgr
+        m_Snmpmgr.Config("ShareLocalPort=True")
     End Sub
 
     ''' <summary>
@@ -125,6 +132,7 @@ Public Class CSnmpMgr
         ' The IP address is not queried; it is taken from the reply's source address.
         ip = e.SourceAddress
         Dim index As Integer
+        If e.ErrorStatus = 0 Then
         For index = 1 To snmp.ObjCount
             ' OIDs match only with the ".1" suffix used in the request.
             Select Case snmp.ObjId(index)
@@ -137,12 +145,16 @@ Public Class CSnmpMgr
                     bootProtocolEnable = System.Convert.ToInt32(snmp.ObjValue(index))
             End Select
         Next index
+        End If
         ' The handler is detached and the component disposed before the event is raised, so the
         ' values are copied into locals above.
         RemoveHandler m_Snmpmgr.OnResponse, AddressOf m_Snmpmgr_OnGetipResponse
         m_Snmpmgr.Interrupt()
         m_Snmpmgr.Dispose()
-        RaiseEvent OnGetIpResponse(ip, Subnet, gateway, bootProtocolEnable)
+        RecreateSnmpmgr()
+        If e.ErrorStatus = 0 Then
+            RaiseEvent OnGetIpResponse(ip, Subnet, gateway, bootProtocolEnable)
+        End If
     End Sub
     Public Sub Dispose()
         ' Interrupt stops a pending request before the component is released.
