@@ -44,6 +44,7 @@ Public Class IPCheck
     End Function
 
     Private Function CheckPing() As Boolean
+        m_PingReply = False
         Dim ping As New Ping()
         Try
             ' The handlers are attached before PingHost so that a reply arriving during the
