@@ -29,6 +29,14 @@ Public Class OptionPanelTests
                 Assert.True(again.UpdateDeviceListCheckBox.Checked)
                 Assert.Equal(3, again.UpdateIntervalComboBox.SelectedIndex)
             End Using
+
+            ' A zero interval shows the first step (one minute).
+            reg.SetValue("interval", 0)
+            Dim zero As New GeneralOptionDialogPanel1
+            Using TestApp.Host(zero)
+                zero.UpdateUI(context)
+                Assert.Equal(0, zero.UpdateIntervalComboBox.SelectedIndex)
+            End Using
         End Using
     End Sub
 
