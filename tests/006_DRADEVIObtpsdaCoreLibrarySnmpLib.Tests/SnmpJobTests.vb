@@ -109,8 +109,12 @@ Public Class SnmpJobTests
         Dim host As String = Nothing
         Using agent = StartAgentOn161(host)
             Dim setter As New CSnmpMgr()
+            Dim setBy As String = Nothing
+            AddHandler setter.OnAutoIpSetSuccess, Sub(sender As Object, newAddress As String) setBy = newAddress
             setter.SetValue(host, "private", CMibDefine.OID_KM_GATEWAY & ".1", "127.0.0.2", CSnmpMgr.EObjectType.IPAddress)
-            Assert.True(WaitUntil(Function() agent(CMibDefine.OID_KM_GATEWAY & ".1") = "127.0.0.2"))
+            Assert.True(WaitUntil(Function() setBy IsNot Nothing))
+            Assert.Equal(host, setBy)
+            Assert.Equal("127.0.0.2", agent(CMibDefine.OID_KM_GATEWAY & ".1"))
             setter.Dispose()
 
             Dim getter As New CSnmpMgr()
