@@ -316,11 +316,7 @@ Public Class FEditInfoPanel1
         End If
         Try
             'call UI updata api;
-            If e.Error IsNot Nothing Then
-                Me.Invoke(New showAppendFormDelegate(AddressOf showAppendForm), New Object() {Nothing})
-            Else
-                Me.Invoke(New showAppendFormDelegate(AddressOf showAppendForm), New Object() {e.Result})
-            End If
+            Me.Invoke(New showAppendFormDelegate(AddressOf showAppendForm), New Object() {If(e.Error Is Nothing, e.Result, Nothing)})
         Catch ex As Exception
         Finally
             If progressForm IsNot Nothing Then
