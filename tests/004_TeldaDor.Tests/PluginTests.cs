@@ -104,8 +104,8 @@ namespace TeldaDor.Tests
                 var ends = new List<bool>();
                 screen.OnExitAction += (s, e) => ends.Add(e.IsEnd);
                 Assert.True(screen.Init(new Bean(), new Bean()));
-                // the connection notice (no SSL) is confirmed with OK
-                var msgs = Ui.WithModals(() => Assert.True(screen.Execute(null)), f => f.DialogResult = DialogResult.OK);
+                // the connection notice (no SSL) is confirmed with OK; the wait window closes itself
+                var msgs = Ui.WithModals(() => Assert.True(screen.Execute(null)), Confirm);
                 Assert.Empty(msgs);
                 Assert.Contains("stand-in k1", screen.Text);
                 var list = Ui.Find<ListView>(screen, "FontFormListView");

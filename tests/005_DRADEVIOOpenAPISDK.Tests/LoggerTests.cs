@@ -23,7 +23,10 @@ namespace DRADEVIO.OpenAPISDK.Tests
 				foreach (string f in new[] { "OpenAPISDK1.log", "OpenAPISDK2.log" })
 				{
 					string p = Path.Combine(Folder, f);
-					if (File.Exists(p)) text += File.ReadAllText(p);
+					// shared for writing as the writer opens it: a read-only share would make its writes fail
+					if (File.Exists(p))
+						using (StreamReader r = new StreamReader(new FileStream(p, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)))
+							text += r.ReadToEnd();
 				}
 				if (text.Split(new[] { marker }, StringSplitOptions.None).Length - 1 >= expectedCount) break;
 				Thread.Sleep(50);
