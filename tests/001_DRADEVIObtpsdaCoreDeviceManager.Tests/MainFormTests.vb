@@ -71,6 +71,13 @@ Public Class MainFormTests
                 Assert.Empty(MyApp.RunningOperationList)
                 Application.DoEvents()
 
+                ' 実行に失敗したオペレーターは実行中の一覧からもシャットダウン抑止の一覧からも外れる
+                TestAction.ExecuteResult = False
+                launcher.ActionToolStrip.Items(0).PerformClick()
+                TestAction.ExecuteResult = True
+                Assert.Empty(MyApp.RunningOperationList)
+                Assert.Empty(CType(GetType(MDIMainForm).GetField("m_ShutdownControlList", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(main), IList))
+
                 ' デバイスビジー: ロックされたデバイスは他の処理から編集できず、ロック表に出る
                 Dim lockObject = main.GetLockObject()
                 lockObject.SetValue("Key", device.GetValueAsString("Key"))

@@ -67,6 +67,7 @@ Public Class TestAction
     Implements IAction
 
     Public Shared Last As TestAction
+    Public Shared ExecuteResult As Boolean = True
     Public Id As String
     Public Initialized As Boolean
     Public Executed As Boolean
@@ -85,7 +86,7 @@ Public Class TestAction
 
     Public Function Execute(ByVal parent As Form) As Boolean Implements IAction.Execute
         Executed = True
-        Return True
+        Return ExecuteResult
     End Function
 
     Public Function ConfirmQuit() As Boolean Implements IAction.ConfirmQuit

@@ -926,6 +926,9 @@ Partial Public Class MDIMainForm
                         If MyApp.RunningOperationList.Contains(FPL) Then
                             MyApp.RunningOperationList.Remove(FPL)
                         End If
+                        If Me.m_ShutdownControlList.Contains(FPL) Then
+                            Me.m_ShutdownControlList.Remove(FPL)
+                        End If
                     End If
                 Else
                     ' When InitAction fails, the operator is taken back out of the running list
