@@ -358,7 +358,7 @@ namespace TeldaDor
                     return;
                 }
 
-                // With no list, the duplicate check and the write-back below are both skipped.
+                // With no list, the duplicate check is skipped.
                 if (sLst != null)
                 {
                     foreach (FdDevSrchInfo s in sLst)
@@ -402,16 +402,16 @@ namespace TeldaDor
                             }
                         }
                     }
-
-                    // Fields are copied only after every check has passed, so a rejected attempt
-                    // leaves fdDevSrchInfo unchanged.
-                    fdDevSrchInfo.IPAddress = IPAddressTextBox.Text;
-                    fdDevSrchInfo.SubnetMask = SubnetMaskTextBox.Text;
-                    fdDevSrchInfo.Snmpv1ComName = SNMPCommunityNameTextBox.Text;
-                    fdDevSrchInfo.Snmpv3UserName = SNMPUserNameTextBox.Text;
-                    fdDevSrchInfo.Snmpv3ContextName = SNMPContextNameTextBox.Text;
-                    fdDevSrchInfo.SnmpPortNum = int.Parse(SNMPPortNumTextBox.Text);
                 }
+
+                // Fields are copied only after every check has passed, so a rejected attempt
+                // leaves fdDevSrchInfo unchanged.
+                fdDevSrchInfo.IPAddress = IPAddressTextBox.Text;
+                fdDevSrchInfo.SubnetMask = SubnetMaskTextBox.Text;
+                fdDevSrchInfo.Snmpv1ComName = SNMPCommunityNameTextBox.Text;
+                fdDevSrchInfo.Snmpv3UserName = SNMPUserNameTextBox.Text;
+                fdDevSrchInfo.Snmpv3ContextName = SNMPContextNameTextBox.Text;
+                fdDevSrchInfo.SnmpPortNum = int.Parse(SNMPPortNumTextBox.Text);
 
                 // The OK button has no DialogResult of its own. Setting it here is the only way
                 // this dialog closes with OK.

@@ -180,6 +180,17 @@ namespace TeldaDor.Tests
                 next.BinDataToDevSrchInfo();
                 var s = (FdDevSrchInfo)Assert.Single(next.DevSrchInfoList);
                 Assert.Equal(new object[] { "127.0.0.1", "255.255.255.0", 16161 }, new object[] { s.IPAddress, s.SubnetMask, s.SnmpPortNum });
+
+                // Without a list to check against, the entered range still comes back.
+                using (var dialog = new DetectSettingForm(null, null))
+                {
+                    dialog.Show();
+                    Ui.Find<TextBox>(dialog, "IPAddressTextBox").Text = "127.0.0.2";
+                    Ui.Find<TextBox>(dialog, "SubnetMaskTextBox").Text = "255.255.255.0";
+                    Ui.Click(dialog, "DetectRangeSettingOKButton");
+                    Assert.Equal(DialogResult.OK, dialog.DialogResult);
+                    Assert.Equal("127.0.0.2", dialog.fdDevSrchInfo.IPAddress);
+                }
             }
         }
 
