@@ -68,7 +68,7 @@ namespace DRADEVIO.OpenAPISDK.OpenSSLNET
 
         //EXPORT const char *OBJ_nid2sn(int n);
         [DllImport(Libeay)]
-        public static extern String OBJ_nid2sn(int n);
+        public static extern IntPtr OBJ_nid2sn(int n);
 
         //EXPORT int OBJ_obj2nid(const ASN1_OBJECT *o);
         [DllImport(Libeay)]
@@ -114,7 +114,7 @@ namespace DRADEVIO.OpenAPISDK.OpenSSLNET
         public static extern int SSL_set_cipher_list(IntPtr s, String str);
         //EXPORT char *	SSL_cipher_get_version(const SSL_CIPHER *c);
         [DllImport(Ssleay, EntryPoint = "SSL_CIPHER_get_version")]
-        public static extern String SSL_cipher_get_version(IntPtr c);
+        public static extern IntPtr SSL_cipher_get_version(IntPtr c);
         //EXPORT X509 *	SSL_get_peer_certificate(const SSL *s);
         [DllImport(Ssleay, EntryPoint = "SSL_get1_peer_certificate")]
         public static extern IntPtr SSL_get_peer_certificate(IntPtr ssl);
@@ -130,7 +130,7 @@ namespace DRADEVIO.OpenAPISDK.OpenSSLNET
         public static extern int SSL_read(IntPtr ssl, IntPtr buf, int num);
         //EXPORT int	SSL_peek(SSL *s,void *buf,int num);
         [DllImport(Ssleay)]
-        public static extern int SSL_peek(IntPtr ssl, ref IntPtr buf, int num);
+        public static extern int SSL_peek(IntPtr ssl, IntPtr buf, int num);
         //EXPORT int	SSL_write(SSL *s,const void *buf,int num);
         [DllImport(Ssleay)]
         public static extern int SSL_write(IntPtr ssl, IntPtr buf, int num);
@@ -151,10 +151,10 @@ namespace DRADEVIO.OpenAPISDK.OpenSSLNET
         public static extern void SSL_free(IntPtr ssl);
 
         //EXPORT X509 * X509_new(void);
-        [DllImport(Ssleay)]
+        [DllImport(Libeay)]
         public static extern IntPtr X509_new();
         //EXPORT void 	X509_free(X509 *a);
-        [DllImport(Ssleay)]
+        [DllImport(Libeay)]
         public static extern void X509_free(IntPtr a);
         [DllImport(Libeay)]
         public static extern IntPtr X509_get_subject_name(IntPtr x509);
@@ -162,18 +162,18 @@ namespace DRADEVIO.OpenAPISDK.OpenSSLNET
         public static extern IntPtr X509_get_issuer_name(IntPtr x509);
         //EXPORT char * X509_NAME_oneline(X509_NAME *a,char *buf,int size);
         [DllImport(Libeay)]
-        public static extern String X509_NAME_oneline(IntPtr x509_name, String buf, int size);
+        public static extern IntPtr X509_NAME_oneline(IntPtr x509_name, StringBuilder buf, int size);
         //EXPORT int X509_get_ext_count(X509 *x);
-        [DllImport(Ssleay)]
+        [DllImport(Libeay)]
         public static extern int X509_get_ext_count(IntPtr x509);
         //EXPORT X509_EXTENSION * X509_get_ext(X509 *x,int loc);
-        [DllImport(Ssleay)]
+        [DllImport(Libeay)]
         public static extern IntPtr X509_get_ext(IntPtr x509, int loc);
         //EXPORT ASN1_OBJECT * X509_EXTENSION_get_object(X509_EXTENSION *ex);
-        [DllImport(Ssleay)]
+        [DllImport(Libeay)]
         public static extern IntPtr X509_EXTENSION_get_object(IntPtr x509_ext);
         //EXPORT X509V3_EXT_METHOD * X509V3_EXT_get(X509_EXTENSION *ext);
-        [DllImport(Ssleay)]
+        [DllImport(Libeay)]
         public static extern IntPtr X509V3_EXT_get(IntPtr x509_ext);
 
 

@@ -162,9 +162,7 @@ namespace DRADEVIO.OpenAPISDK.BaseLayer.DevRequest
 
                         // イベント通知（要求を解析したとき）
                         response = base.DoEvent(ip, reqcon, ref m_DevReqList);
-                        // Equals on a byte array compares references, so this is true only when
-                        // DoEvent returns that same array instance.
-                        if ((response == null) || (response.Equals(Encoding.UTF8.GetBytes("AppReqDummy"))))
+                        if ((response == null) || (Encoding.UTF8.GetString(response) == "AppReqDummy"))
                         {
                             if (m_Log != null)
                                 m_Log.Trace(m_HostIpAddr, "response is null. AppReqDummy");
