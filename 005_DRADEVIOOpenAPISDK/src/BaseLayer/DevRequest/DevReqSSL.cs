@@ -1,4 +1,5 @@
 using System;
+using System.Linq;
 using System.Text;
 using System.Threading;
 using System.IO;
@@ -162,7 +163,7 @@ namespace DRADEVIO.OpenAPISDK.BaseLayer.DevRequest
 
                         // イベント通知（要求を解析したとき）
                         response = base.DoEvent(ip, reqcon, ref m_DevReqList);
-                        if ((response == null) || (Encoding.UTF8.GetString(response) == "AppReqDummy"))
+                        if ((response == null) || (response.SequenceEqual(Encoding.UTF8.GetBytes("AppReqDummy"))))
                         {
                             if (m_Log != null)
                                 m_Log.Trace(m_HostIpAddr, "response is null. AppReqDummy");
